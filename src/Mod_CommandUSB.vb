@@ -7,6 +7,12 @@ Module Mod_CommandUSB
     ''' </summary>
     Public Const MAX_SEND_RETRY As Short = 10
 
+    ''' <summary>
+    ''' Status byte of a reply: the same ACK and NAK codes as the Ethernet side.
+    ''' </summary>
+    Public Const ACK_OK As Byte = CMD_ACK
+    Public Const ACK_NG As Byte = CMD_NAK
+
     Private Const CMD_READ_MAIN_CPU_VERSION As Byte = &H0
     Private Const CMD_READ_MAIN_CPU_VERSION_FOR_S0XD As Byte = &H3A
     Private Const CMD_READ_BAND_CODE As Byte = &H39

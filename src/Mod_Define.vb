@@ -4,6 +4,12 @@ Module Mod_Define
     Public Const LOCATION_NUM As Integer = 4
     Public Const CUSTOM_GP_NUM As Integer = 12
     ''' <summary>
+    ''' The upper bound of the per-group arrays (CUSTOM_GP_NUM - 1); CH_NUM_MAX_CUSTOM_GP is the
+    ''' group count of a .src file.
+    ''' </summary>
+    Public Const NUM_CUSTOM_GP As Integer = CUSTOM_GP_NUM - 1
+    Public Const CH_NUM_MAX_CUSTOM_GP As Integer = CUSTOM_GP_NUM
+    ''' <summary>
     ''' Both values are 24. T_CG and T_SETING_CUSTOM_GROUP size their arrays by MAX_CUSTOM_CH_NUM,
     ''' not by this default.
     ''' </summary>
@@ -46,6 +52,10 @@ Module Mod_Define
     Public Const DATA_LOCATION_US As Byte = 2
     Public Const DATA_LOCATION_EUROPE As Byte = 3
     Public Const DATA_LOCATION_CHINA As Byte = 4
+    Public Const USE_LOCATION_1 As Byte = DATA_LOCATION_JAPAN
+    Public Const USE_LOCATION_2 As Byte = DATA_LOCATION_US
+    Public Const USE_LOCATION_3 As Byte = DATA_LOCATION_EUROPE
+    Public Const USE_LOCATION_4 As Byte = DATA_LOCATION_CHINA
     Public Const EVT_PROGRESS_NONE As Integer = 0
     Public Const EVT_PROGRESS_CH_PLAN_READ As Integer = 1
     Public Const EVT_PROGRESS_MODEL_PROPERTY As Integer = 2
@@ -124,6 +134,11 @@ Module Mod_Define
     ''' pages).
     ''' </summary>
     Public Const EEP_CH_PLAN_HEAD_ADR As Integer = 512
+    ''' <summary>
+    ''' Start addresses of the channel plan: &H200 for the 1K and 2K kinds, &H600 for the 4K kind.
+    ''' </summary>
+    Public Const EEP_CNT_PAGE_NUM_0512 As Integer = 512
+    Public Const EEP_CNT_PAGE_NUM_1536 As Integer = 1536
     Public Const EEP_CH_PLAN_HEAD_SIZE As Integer = 256
     Public Const EEP_CH_PLAN_DATE_SIZE As Integer = 8
     ''' <summary>
@@ -167,6 +182,10 @@ Module Mod_Define
     Public Const MAX_LOCATION As Integer = 4
     Public Const MAX_SEL_LOC_DISP As Integer = 1
     Public Const MAX_GUARD_BAND_STEP_NUM As Integer = 40
+    ''' <summary>
+    ''' What String.IndexOf returns when nothing is found.
+    ''' </summary>
+    Public Const Not_Found As Integer = -1
     Public Const CH_PLAN_CE3338 As Short = 44
     Public Const CH_PLAN_CE33 As Short = 41
     Public Const CH_PLAN_CE36 As Short = 42
@@ -694,6 +713,216 @@ Module Mod_Define
         ERR4 = 4
         ERR_CRITICAL = 5
         OK_CUSTOM_NONE = 6
+        ''' <summary>
+        ''' Write and read results share the ERR1..ERR4 codes: Form_Result shows message i for code i+1.
+        ''' </summary>
+        SUCCESS = 0
+        NG = 1
+        ERR_WRITE = 1
+        ERR_RESET = 2
+        ERR_CON_CHECK = 3
+        ERR_DEST_UNMATCH = 4
+    End Enum
+
+    ''' <summary>
+    ''' Read_Job stores E_RESULT values; these are the same codes as the progress dialog reads them.
+    ''' </summary>
+    Public Enum E_READ_RET As Integer
+        OK_READ = E_RESULT.OK
+        NG_READ_TIMEOUT = E_RESULT.ERR1
+        NG_READ_WRONG_DATA = E_RESULT.ERR2
+        NG_CLOSE_PORT = E_RESULT.ERR3
+        NG_READ_OTHER = E_RESULT.ERR4
+        OK_READ_CUSTOM_NONE = E_RESULT.OK_CUSTOM_NONE
+    End Enum
+
+    ''' <summary>
+    ''' Erase results: codes 1 to 3 are the erase messages of Form_Result.
+    ''' </summary>
+    Public Enum RESULT_INFO As Integer
+        OK = 0
+        ERR_WRITE_EEPROM = 1
+        ERR_RESET = 2
+        ERR_DEST_UNMATCH = 3
+    End Enum
+
+    Public Enum E_CHK_RET As Integer
+        NG = 1
+    End Enum
+
+    Public Enum E_RESULT_INDEX As Integer
+        RESULT_NO_GOOD = 1
+    End Enum
+
+    Public Enum E_ADD_NEW_DEVICE_RET As Integer
+        ERR = E_RESULT_INDEX.RESULT_NO_GOOD
+    End Enum
+
+    Public Enum E_PROGRESS_EVENT As Integer
+        ADD_NEW_DEVICE = EVT_PROGRESS_ADD_NEW_DEVICE
+    End Enum
+
+    Public Enum E_CONFIRM_EVENT As Integer
+        NONE = EVT_PRECONFIRM_NONE
+        BREAK = EVT_PRECONFIRM_NO
+    End Enum
+
+    ''' <summary>
+    ''' Both sets of names are the Location of the INI file (DATA_LOCATION_ codes).
+    ''' </summary>
+    Public Enum E_LOCATION As Byte
+        JAPAN = DATA_LOCATION_JAPAN
+        USA = DATA_LOCATION_US
+        EUROPE = DATA_LOCATION_EUROPE
+        CHINA = DATA_LOCATION_CHINA
+        TWN_4LD = DATA_LOCATION_JAPAN
+        KOR_2LD = DATA_LOCATION_US
+        CHN_3LD = DATA_LOCATION_EUROPE
+        EUR_1LD = DATA_LOCATION_CHINA
+    End Enum
+
+    Public Enum E_GMC_OR_GSC As Byte
+        GSC_TAIWAN = DATA_LOCATION_JAPAN
+        GMC = DATA_LOCATION_US
+        GSC_CN = DATA_LOCATION_EUROPE
+        GSC_US_LA = DATA_LOCATION_CHINA
+    End Enum
+
+    Public Enum LOCATION_INDEX As Integer
+        COM_EAST = DATA_LOCATION_JAPAN
+        COM_WEST = DATA_LOCATION_US
+        COM_KIDOU = DATA_LOCATION_EUROPE
+        COM_NOT_DEFINE = DATA_LOCATION_CHINA
+    End Enum
+
+    ''' <summary>
+    ''' IniFileData.location values as the custom-group dialog names them.
+    ''' </summary>
+    Public Enum E_DST_LOCATION As Integer
+        IMPORT = DATA_LOCATION_JAPAN
+        JPN = DATA_LOCATION_US
+        ASIA = DATA_LOCATION_EUROPE
+        IC = DATA_LOCATION_CHINA
+    End Enum
+
+    ''' <summary>
+    ''' Destination (slot) index, the column of LD_Table.
+    ''' </summary>
+    Public Enum E_DEST As Integer
+        DEST1 = 0
+        DEST2 = 1
+        DEST3 = 2
+        DEST4 = 3
+        DEST5 = 4
+    End Enum
+
+    Public Enum E_DST As Integer
+        LS500 = 0
+        LS400 = 1
+        LS500A = 2
+        LS700 = 3
+        LS900 = 4
+    End Enum
+
+    Public Enum E_BAND As Integer
+        BAND1 = E_DISP_CG_CTRL_INDEX.RADIO_1
+        BAND2 = E_DISP_CG_CTRL_INDEX.RADIO_2
+        BAND3 = E_DISP_CG_CTRL_INDEX.RADIO_3
+        BAND4 = E_DISP_CG_CTRL_INDEX.RADIO_4
+        BAND5 = E_DISP_CG_CTRL_INDEX.RADIO_5
+    End Enum
+
+    ''' <summary>
+    ''' Ethernet destination codes (the LDCode_Table values of locations 2 to 4).
+    ''' </summary>
+    Public Enum E_DIR_MODULE As Integer
+        WL_SIMU = 29
+        WM_SIMU = 23
+        WH_SIMU = 24
+        WL_CE = 44
+        WM_CE = 40
+        WH_CE = 48
+        JAB_CE = 36
+        WL_CHASER = 132
+    End Enum
+
+    Public Enum E_R1J_BAND_CODE As Integer
+        WH = CH_PLAN_JB
+    End Enum
+
+    ''' <summary>
+    ''' SubMsg returns the answer of an OK/Cancel box: OK = 1, Cancel = 2.
+    ''' </summary>
+    Public Enum E_MSG_SELECTION As Integer
+        SELECTION_YES = MsgBoxResult.Ok
+        SELECTION_NO = MsgBoxResult.Cancel
+    End Enum
+
+    Public Enum E_MSG_BTN As Integer
+        E_MSG_BTN_YES = MsgBoxResult.Ok
+        E_MSG_BTN_NO = MsgBoxResult.Cancel
+    End Enum
+
+    Public Enum SettingCustomGP_Disp_state_Enum As Integer
+        E_STATE_SETTING_INVALID = STS_DISP_CG_INIT
+        E_STATE_SETTING_READY = STS_DISP_CG_IDLE
+        E_STATE_SETTING_IGNORE_1CH = STS_DISP_CG_RADIO_CANCEL
+    End Enum
+
+    Public Enum E_DISP_STS As Integer
+        E_DISP_STS_OFF = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_INVALID
+        E_DISP_STS_ON = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_READY
+    End Enum
+
+    ''' <summary>
+    ''' The resource number of a plan kind: the TYPE_ codes, which Read_Resource and getEepType take.
+    ''' </summary>
+    Public Enum E_EEPTYPE As Byte
+        E_TYPE01 = TYPE_JB_V1
+        E_TYPE02 = TYPE_J34B_V1
+        E_TYPE04 = TYPE_U1424_V1
+        E_TYPE05 = TYPE_U3040_V1
+        E_TYPE06 = TYPE_U4250_V1
+        E_TYPE07 = TYPE_CE3338_V1
+        E_TYPE08 = TYPE_CE4248_V1
+        E_TYPE09 = TYPE_CE5157_V1
+        E_TYPE10 = TYPE_CE6267_V1
+        E_TYPE17 = TYPE_WL_V2
+        E_TYPE18 = TYPE_WM_V2
+        E_TYPE19 = TYPE_WH_V2
+        E_TYPE20 = TYPE_JAB_V2
+        E_TYPE21 = TYPE_JB_V2
+        E_TYPE22 = TYPE_1_2G_V2
+        E_TYPE23 = TYPE_U1424_V2
+        E_TYPE24 = TYPE_U3040_V2
+        E_TYPE25 = TYPE_U4250_V2
+        E_TYPE26 = TYPE_CE3338_V2
+        E_TYPE27 = TYPE_CE4248_V2
+        E_TYPE28 = TYPE_CE5157_V2
+        E_TYPE29 = TYPE_CE6267_V2
+        E_TYPE31 = TYPE_WL_WM_WH_V3
+        E_TYPE32 = TYPE_WH_JB_1_2G_V3
+        E_TYPE33 = TYPE_CN2935_V2
+    End Enum
+
+    ''' <summary>
+    ''' The upper bound of an EEPROM image (page count less one).
+    ''' </summary>
+    Public Enum E_EEPSIZE As Integer
+        SIZE_NONE = 0
+        SIZE1K = V1_TX_EEPROM_WRITE_SIZE - 1
+        SIZE2K = V2_TX_EEPROM_WRITE_SIZE - 1
+        SIZE4K = V3_TX_EEPROM_WRITE_SIZE - 1
+    End Enum
+
+    Public Enum E_TF_FLAG As Integer
+        _FALSE = 0
+        _TRUE = 1
+        _INVALID = &HFFFF
+    End Enum
+
+    Public Enum E_TF_ENABLE As Integer
+        ENABLE = 1
     End Enum
 
     Public Enum E_TV_FILE_INDEX As Integer

@@ -162,4 +162,12 @@ Module Mod_Msg
 ERR_HANDLE:
     End Function
 
+    ' =============================================================================
+    ' @brief  Text in the user's language (this tool has one language: the text as given)
+    ' @param  [in] str - text
+    ' @retval text to show
+    Public Function FROM_LANGUAGE(ByVal str As String) As String
+        Return str
+    End Function
+
 End Module

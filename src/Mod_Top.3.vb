@@ -120,7 +120,7 @@ Partial Module Mod_Top
                                     NullOK = False
 
                                 Case E_RET_USB.OK
-                                    If Mod_SerialPort.CheckMELMELORVersion(modelTypeIndex:=modelTypeIndex, strMelmelorVersion:=strMelmelorVersion) = True Then
+                                    If Mod_SerialPort.CheckMELMELORVersion(modelTypeIndex, strMelmelorVersion) = True Then
                                         trComUsb(intLoop).strDest = strDest
                                         ' ■宛先区分インデックス数値の格納
                                         trComUsb(intLoop).simukeIndex = Mod_Top.GetSimukeIndexFromStrDest(strDest)
@@ -237,10 +237,10 @@ Partial Module Mod_Top
 
                                 ' 機種コード
                                 If Mod_CommandEthernet.CmdModelCode(0, byModelCode) Then
-                                    modelTypeIndex = Mod_Ethernet.GetModelTypeIndexFromByteCode(bModelCode:=byModelCode)
+                                    modelTypeIndex = Mod_Ethernet.GetModelTypeIndexFromByteCode(byModelCode)
 
                                     If Mod_CommandEthernet.CmdSystemVersion(0, strMelmelorVersion) Then
-                                        If (Mod_SerialPort.CheckMELMELORVersion(modelTypeIndex:=modelTypeIndex, strMelmelorVersion:=strMelmelorVersion)) Then
+                                        If (Mod_SerialPort.CheckMELMELORVersion(modelTypeIndex, strMelmelorVersion)) Then
 
                                             trComEther(intLoop).ipAdr = tNic(MaxNumIndex).tmpIp(intLoop)
                                             ' comIndex is the running count of accepted Ethernet

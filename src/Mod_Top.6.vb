@@ -85,7 +85,7 @@ Partial Module Mod_Top
                             ' At location 1 these two kinds use the 72 MHz N-band block builder.
                             ' Every other kind and location uses make_EEPROM_Data_New. A failed
                             ' build is reported and the loop moves on to the next kind.
-                            Case E_CH_PLAN_KIND_INDEX.WH_JB_J34B_V1, E_CH_PLAN_KIND_INDEX.WH_JB_J34B_V2
+                            Case E_CH_PLAN_KIND_INDEX.WL_WM_WH_V3, E_CH_PLAN_KIND_INDEX.WH_JB_J1_2G_V3
                                 If make_EEPROM_Data_New_72MHz_NBandBlock(CType(i, E_CH_PLAN_KIND_INDEX)) <> (True) Then
                                     SubMsg(E_MSG_INDEX.ERR_CRITICAL, "", "Make EEP ROM")
                                     Continue For
@@ -113,7 +113,7 @@ Partial Module Mod_Top
                 Select Case IniFileData.location
                     Case 1
                         Select Case i
-                            Case E_CH_PLAN_KIND_INDEX.WH_JB_J34B_V1, E_CH_PLAN_KIND_INDEX.WH_JB_J34B_V2
+                            Case E_CH_PLAN_KIND_INDEX.WL_WM_WH_V3, E_CH_PLAN_KIND_INDEX.WH_JB_J1_2G_V3
                                 If make_EEPROM_Data_New_72MHz_NBandBlock(CType(i, E_CH_PLAN_KIND_INDEX)) <> True Then
                                     SubMsg(E_MSG_INDEX.ERR_CRITICAL, "", "Make EEP ROM")
                                     Continue For

@@ -9,6 +9,14 @@ Partial Module Mod_Top
     Public Const DEST_INDEX_2 As Integer = 2
     Public Const DEST_INDEX_3 As Integer = 3
     Public Const DEST_INDEX_4 As Integer = 4
+    ''' <summary>
+    ''' The same slots named by destination, as the .src loader uses them.
+    ''' </summary>
+    Public Const DEST_INDEX_JB As Integer = DEST_INDEX_0
+    Public Const DEST_INDEX_J34B As Integer = DEST_INDEX_1
+    Public Const DEST_INDEX_JAB As Integer = DEST_INDEX_2
+    Public Const DEST_INDEX_J34BR As Integer = DEST_INDEX_3
+    Public Const DEST_INDEX_J43B As Integer = DEST_INDEX_4
 
     Private tDispTreeViewInfo() As T_DISP_TREEVIEW_INFO
     Private TreeViewParentIndex As Integer
