@@ -327,8 +327,8 @@ Public Class Form_CustomSetting
                 If tMyInfo.tCustomSetting.tCG(freqIndex).freqNum < tempChannel Then
                     If chIndex < tempChannel - 1 Then
                         If DG_CG.Rows(chIndex).Cells(freqIndex).Value IsNot Nothing Then
-                            ' In this comparison, a cell holding Nothing also counts as empty.
-                            If DG_CG.Rows(chIndex + 1).Cells(freqIndex).Value = "" Then
+                            ' An empty cell holds Nothing; a filled one holds a list index (Integer).
+                            If DG_CG.Rows(chIndex + 1).Cells(freqIndex).Value Is Nothing Then
                                 DG_CG.Rows(chIndex + 1).Cells(freqIndex).ReadOnly = False
                                 tMyInfo.tCustomSetting.tCG(freqIndex).freqNum = tMyInfo.tCustomSetting.tCG(freqIndex).freqNum + 1
                             End If

@@ -1252,7 +1252,7 @@ ERR_subCheckSrcFileAbleToWrite:
     ''' Band code from the given location's table. An unknown location or an index outside the table
     ''' gives 0xFF.
     ''' </summary>
-    Private Function getBandCode(ByVal locDat As Byte, ByVal modelIdx As Byte, ByVal bandIdx As Integer) As Byte
+    Public Function getBandCode(ByVal locDat As Byte, ByVal modelIdx As Byte, ByVal bandIdx As Integer) As Byte
 
         On Error GoTo ERR_getBandCode
 
