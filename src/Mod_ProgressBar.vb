@@ -112,6 +112,7 @@ Module Mod_ProgressBar
                                         Form_CustomSetting.Visible = False
                                         Form_CustomSetting.ShowDialog()
                                 End Select
+                                .Close()
                             Case E_READ_RET.OK_READ_CUSTOM_NONE
                                 .Visible = False
                                 .TopMost = False

@@ -48,6 +48,7 @@ Module UI
                              Messages.Clear()
                              formHandlers.Clear()
                              body()
+                             DisposeForms()
                          Catch ex As Exception
                              err = ExceptionDispatchInfo.Capture(ex)
                          Finally
@@ -57,6 +58,16 @@ Module UI
             done.WaitOne()
         End Using
         If err IsNot Nothing Then err.Throw()
+    End Sub
+
+    ''' <summary>
+    ''' Disposes the default form instances a test left: Mono's finalizer of a closed form with text
+    ''' boxes throws at unload, and the test run then ends in error.
+    ''' </summary>
+    Private Sub DisposeForms()
+        For Each p In GetType(TelsaZo.My.MyProject.MyForms).GetProperties().Where(Function(x) GetType(Form).IsAssignableFrom(x.PropertyType))
+            p.SetValue(Forms, Nothing)
+        Next
     End Sub
 
     Private Sub Loop_()
@@ -112,7 +123,7 @@ Module UI
             Dim dlg = Field(top, "owner")
             If Answers.Count > 0 AndAlso TypeOf Answers.Peek() Is String Then
                 DirectCast(Field(dlg, "fileNameComboBox"), ComboBox).Text = CStr(Answers.Dequeue())
-                dlg.GetType().GetMethod("OnClickOpenSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(dlg, New Object() {Nothing, EventArgs.Empty})
+                GetType(FileDialog).GetMethod("OnClickOpenSaveButton", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(dlg, New Object() {Nothing, EventArgs.Empty})
             Else
                 top.DialogResult = DialogResult.Cancel
             End If
@@ -121,8 +132,12 @@ Module UI
             If i < 0 Then Return
             Dim handle = formHandlers(i).Value
             formHandlers.RemoveAt(i)
-            handle(top)
-            If top.Visible AndAlso Not top.IsDisposed Then top.Close()
+            ' Run once this tick is over: a timer doesn't tick again inside its own Tick, and the
+            ' dialogs the handler opens (e.g. Add's OK job) need it to be answered.
+            top.BeginInvoke(Sub()
+                                handle(top)
+                                If top.Visible AndAlso Not top.IsDisposed Then top.Close()
+                            End Sub)
         End If
     End Sub
 

@@ -1,0 +1,180 @@
+Imports System.Net
+Imports System.Net.NetworkInformation
+Imports ReceiverStandIn
+
+''' <summary>
+''' Each unit job end to end, as the main window's buttons start it, against the stand-in unit on
+''' loopback: a DWR-R02D with destination 101 (WL, location 1) holding the WL factory plan.
+''' </summary>
+Public Class DeviceTests
+
+    Private Const UNIT_IP As String = "127.000.000.001"
+    ' Custom flag of a 2K image: page 3, byte 14 (Mod_Top.11 getResultCustomFlagFromEepRead).
+    Private Const CUSTOM_FLAG_ADR As Integer = &H26E
+
+    ''' <summary>The factory plan of a WL unit, as Erase_Job builds it (getResourseType gives TYPE_WL_V2).</summary>
+    Private Shared Function FactoryPlan() As T_EEPROM_DATA()
+        Dim strPlan As String = ""
+        Dim plan() As T_EEPROM_DATA = Nothing
+        Read_Resource(TYPE_WL_V2, strPlan)
+        Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, plan, strPlan)
+        Return plan
+    End Function
+
+    ''' <summary>Starts a stand-in unit at 127.0.0.1 that holds the factory plan.</summary>
+    Private Shared Function StartUnit() As ReceiverUnit
+        Dim unit As New ReceiverUnit(3, 101, "1.50", IPAddress.Loopback)
+        For Each p In FactoryPlan()
+            For i = 0 To EEPROM_PAGE_SIZE - 1
+                unit.Store(p.PageStartAddress + i) = CByte(p.data(i))
+            Next
+        Next
+        unit.Start()
+        Return unit
+    End Function
+
+    ''' <summary>A start at location 1 as of a new process: no unit listed by an earlier test.</summary>
+    Private Shared Sub Start()
+        tMyInfo = Nothing
+        UI.StartAt(1)
+    End Sub
+
+    ''' <summary>Add, typing ip and pressing OK.</summary>
+    Private Shared Sub Add(ip As String)
+        UI.OnForm(Of Form_AddNewDevice)(Sub(f)
+                                            f.MTxt_IP.Text = ip
+                                            f.Btn_OK.PerformClick()
+                                        End Sub)
+        Btn_Add_Top_Job()
+    End Sub
+
+    ''' <summary>Property on the first unit of the tree, as a right click on its node selects it.</summary>
+    Private Shared Sub ReadProperty()
+        tMyInfo.tTopSetting.selectedNode = UI.Forms.Form_Top.TreeView1.Nodes(0).Nodes(0)
+        ContextMenuStrip1_Click_Job()
+    End Sub
+
+    Private Shared Sub WithUnit(body As Action(Of ReceiverUnit))
+        Dim unit = StartUnit()
+        Try
+            UI.Run(Sub() body(unit))
+        Finally
+            unit.Stop()
+        End Try
+    End Sub
+
+    '--- Search and Add ---------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub Search_finds_the_unit_and_fills_the_tree()
+        ' Search broadcasts on every card: only inside the test namespace, whose cards are all loopback addresses.
+        Dim outside = NetworkInterface.GetAllNetworkInterfaces().
+            Where(Function(n) n.OperationalStatus = OperationalStatus.Up AndAlso n.NetworkInterfaceType <> NetworkInterfaceType.Loopback).
+            SelectMany(Function(n) n.GetIPProperties().UnicastAddresses).
+            Where(Function(a) a.Address.AddressFamily = Sockets.AddressFamily.InterNetwork AndAlso a.Address.GetAddressBytes()(0) <> 127).
+            Select(Function(a) a.Address.ToString()).ToArray()
+        Assert.True(outside.Length = 0, "Search would broadcast on " & String.Join(", ", outside) & ": run it with bash tests/run only.")
+
+        WithUnit(Sub(unit)
+                     Start()
+                     Btn_Search_Top_Job()
+                     Assert.Empty(UI.Messages)
+                     Dim tree = UI.Forms.Form_Top.TreeView1
+                     Assert.Equal("WL", tree.Nodes.Cast(Of TreeNode).Single().Text)
+                     Assert.Equal("DWR-R02D(127.0.0.1)", tree.Nodes(0).Nodes.Cast(Of TreeNode).Single().Text)
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Add_where_no_unit_listens_reports_not_detected()
+        UI.Run(Sub()
+                   Start()
+                   Add("127.000.000.005")
+                   Assert.Equal({"DWR with your specified IP address is not detected."}, UI.Messages)
+                   Assert.Empty(UI.Forms.Form_Top.TreeView1.Nodes)
+               End Sub)
+    End Sub
+
+    '--- Write and Property -------------------------------------------------------------------------
+
+    ''' <summary>Band and shown frequency cells of the editor's group column cg.</summary>
+    Private Shared Function GroupOf(f As Form_CustomSetting, cg As Integer) As Object()
+        Return {f.DG_Band.Rows(0).Cells(cg).Value}.Concat(f.DG_CG.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible).Select(Function(r) r.Cells(cg).Value)).ToArray()
+    End Function
+
+    ''' <summary>
+    ''' A WL .src whose group C01 holds the first four frequencies of band 0, made by the editor's
+    ''' MakeSrcData and WriteSrcFile from Create new file; gives the group as the editor showed it.
+    ''' </summary>
+    Private Shared Function MakeSrc(path As String) As Object()
+        Dim group As Object() = Nothing
+        UI.OnForm(Of Form_ModelSetting)(Sub(m) m.Btn_OK.PerformClick())
+        UI.OnForm(Of Form_CustomSetting)(Sub(f)
+                                             Dim src() As Byte = Nothing
+                                             For r = 0 To 3
+                                                 f.DG_CG.Rows(r).Cells(0).Value = r
+                                             Next
+                                             MakeSrcData(src, DEST_INDEX_0, f.Cmb_CH_Num, f.Txt_Custom_Name, f.Cmb_Custom_Type, f.DG_TV_CH, f.DG_Band, f.DG_CG)
+                                             WriteSrcFile(src, path)
+                                             group = GroupOf(f, 0)
+                                             UI.Answers.Enqueue(DialogResult.No)     ' closing asks to save the change
+                                         End Sub)
+        Btn_New_Top_Job()
+        UI.Messages.Clear()
+        Return group
+    End Function
+
+    <Fact>
+    Public Sub Write_of_a_src_then_a_read_gives_back_the_custom_flag_and_the_group()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "DeviceTests.src")
+        WithUnit(Sub(unit)
+                     Start()
+                     Add(UNIT_IP)
+                     Dim written = MakeSrc(path)
+                     UI.Answers.Enqueue(path)
+                     Btn_Read_Top_Job(DEST_INDEX_0)
+                     Btn_Write_Top_Job()
+                     Dim read As Object() = Nothing
+                     UI.OnForm(Of Form_CustomSetting)(Sub(f) read = GroupOf(f, 0))
+                     ReadProperty()
+                     Assert.Equal({"Writing custom settings is complete." & vbCrLf}, UI.Messages)
+                     Assert.Equal(E_TF_FLAG._TRUE, unit.Store(CUSTOM_FLAG_ADR))
+                     Assert.Equal({0, 0, 1, 2, 3}, written.Take(5))
+                     Assert.Equal(written, read)
+                 End Sub)
+    End Sub
+
+    '--- Erase ------------------------------------------------------------------------------------
+
+    <Fact>
+    Public Sub Erase_puts_the_factory_plan_back_and_a_read_says_not_customized()
+        WithUnit(Sub(unit)
+                     unit.Store(CUSTOM_FLAG_ADR) = E_TF_FLAG._TRUE
+                     Start()
+                     Add(UNIT_IP)
+                     Btn_Erase_Top_Job()
+                     ReadProperty()
+                     Assert.Equal({"Erasing custom settings is complete." & vbCrLf, "This model is not customized." & vbCrLf}, UI.Messages)
+                     Dim plan = FactoryPlan()
+                     Assert.Equal(plan.SelectMany(Function(p) p.data.Select(Function(d) CByte(d))), unit.Store.Skip(plan(0).PageStartAddress).Take(plan.Length * EEPROM_PAGE_SIZE))
+                 End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Erase_of_a_unit_whose_destination_changed_reports_a_mismatch()
+        WithUnit(Sub(unit)
+                     Start()
+                     Add(UNIT_IP)
+                     unit.DestinationCode = 105
+                     unit.Store(CUSTOM_FLAG_ADR) = E_TF_FLAG._TRUE
+                     Dim shown As String() = Nothing
+                     UI.OnForm(Of Form_Result)(Sub(f) shown = {f.Text, f.Lbl_Results(0).Text, CStr(f.DGV_Results(0).Rows(0).Cells(0).Value)})
+                     Btn_Erase_Top_Job()
+                     Assert.Equal("Erase", shown(0))
+                     Assert.StartsWith("The following models did not Erase. Because the destination", shown(1))
+                     Assert.Equal("DWR-R02D(127.0.0.1)", shown(2))
+                     Assert.Equal(E_TF_FLAG._TRUE, unit.Store(CUSTOM_FLAG_ADR))
+                 End Sub)
+    End Sub
+
+End Class
