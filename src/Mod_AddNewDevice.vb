@@ -162,7 +162,7 @@ ErrorHandler:
         addLocation = IniFileData.location
 
         With Form_AddNewDevice
-            .MTxt_IP.Text = "192.168.000.001"
+            .MTxt_IP.Text = Configuration.ConfigurationManager.AppSettings("AddNewDeviceIP")
 
             '機器種類一覧の初期化
             .Cmb_ReceiverType.Items.Clear()
