@@ -18,11 +18,6 @@ Public Class CustomSettingTests
         UI.Forms.Form_CustomSetting.Dispose()
     End Sub
 
-    ''' <summary>Cells of group column cg: the band (DG_Band) and the shown frequency rows (DG_CG).</summary>
-    Private Shared Function GroupOf(f As Form_CustomSetting, cg As Integer) As Object()
-        Return {f.DG_Band.Rows(0).Cells(cg).Value}.Concat(f.DG_CG.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible).Select(Function(r) r.Cells(cg).Value)).ToArray()
-    End Function
-
     <Fact>
     Public Sub New_file_with_one_group_is_saved_registered_and_loads_back()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "CustomSettingTests.src")
@@ -41,7 +36,7 @@ Public Class CustomSettingTests
                                                                             g.Btn_OK.PerformClick()
                                                                         End Sub)
                                   f.Btn_Setting.PerformClick()
-                                  saved = GroupOf(f, 2)
+                                  saved = UI.GroupOf(f, 2)
                                   UI.Answers.Enqueue(path)
                                   f.Btn_SaveAs.PerformClick()
                               End Sub)
@@ -50,7 +45,7 @@ Public Class CustomSettingTests
                    Assert.StartsWith("Your save file is registered as the setting for WM.", UI.Messages(0))
                    Assert.Equal(path, IniFileData.loc1src2)
 
-                   UI.OnForm(Of Form_CustomSetting)(Sub(f) loaded = GroupOf(f, 2))
+                   UI.OnForm(Of Form_CustomSetting)(Sub(f) loaded = UI.GroupOf(f, 2))
                    Btn_Property_Top_Job(1)
                End Sub)
 

@@ -97,11 +97,6 @@ Public Class DeviceTests
 
     '--- Write and Property -------------------------------------------------------------------------
 
-    ''' <summary>Band and shown frequency cells of the editor's group column cg.</summary>
-    Private Shared Function GroupOf(f As Form_CustomSetting, cg As Integer) As Object()
-        Return {f.DG_Band.Rows(0).Cells(cg).Value}.Concat(f.DG_CG.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible).Select(Function(r) r.Cells(cg).Value)).ToArray()
-    End Function
-
     ''' <summary>
     ''' A WL .src whose group C01 holds the first four frequencies of band 0, made by the editor's
     ''' MakeSrcData and WriteSrcFile from Create new file; gives the group as the editor showed it.
@@ -116,7 +111,7 @@ Public Class DeviceTests
                                              Next
                                              MakeSrcData(src, DEST_INDEX_0, f.Cmb_CH_Num, f.Txt_Custom_Name, f.Cmb_Custom_Type, f.DG_TV_CH, f.DG_Band, f.DG_CG)
                                              WriteSrcFile(src, path)
-                                             group = GroupOf(f, 0)
+                                             group = UI.GroupOf(f, 0)
                                              UI.Answers.Enqueue(DialogResult.No)     ' closing asks to save the change
                                          End Sub)
         Btn_New_Top_Job()
@@ -135,7 +130,7 @@ Public Class DeviceTests
                      Btn_Read_Top_Job(DEST_INDEX_0)
                      Btn_Write_Top_Job()
                      Dim read As Object() = Nothing
-                     UI.OnForm(Of Form_CustomSetting)(Sub(f) read = GroupOf(f, 0))
+                     UI.OnForm(Of Form_CustomSetting)(Sub(f) read = UI.GroupOf(f, 0))
                      ReadProperty()
                      Assert.Equal({"Writing custom settings is complete." & vbCrLf}, UI.Messages)
                      Assert.Equal(E_TF_FLAG._TRUE, unit.Store(CUSTOM_FLAG_ADR))

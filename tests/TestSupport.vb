@@ -113,6 +113,11 @@ Module UI
         File.WriteAllText(ini, String.Join(vbCrLf, lines) & vbCrLf)
     End Sub
 
+    ''' <summary>Cells of the editor's group column cg: the band (DG_Band) and the shown frequency rows (DG_CG).</summary>
+    Public Function GroupOf(ByVal f As Form_CustomSetting, ByVal cg As Integer) As Object()
+        Return {f.DG_Band.Rows(0).Cells(cg).Value}.Concat(f.DG_CG.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible).Select(Function(r) r.Cells(cg).Value)).ToArray()
+    End Function
+
     Private Sub answerTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles answerTimer.Tick
         Dim top = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
         If top Is Nothing Then Return
