@@ -33,21 +33,6 @@ Public Class DeviceTests
         Return unit
     End Function
 
-    ''' <summary>A start at location 1 as of a new process: no unit listed by an earlier test.</summary>
-    Private Shared Sub Start()
-        tMyInfo = Nothing
-        UI.StartAt(1)
-    End Sub
-
-    ''' <summary>Add, typing ip and pressing OK.</summary>
-    Private Shared Sub Add(ip As String)
-        UI.OnForm(Of Form_AddNewDevice)(Sub(f)
-                                            f.MTxt_IP.Text = ip
-                                            f.Btn_OK.PerformClick()
-                                        End Sub)
-        Btn_Add_Top_Job()
-    End Sub
-
     ''' <summary>Property on the first unit of the tree, as a right click on its node selects it.</summary>
     Private Shared Sub ReadProperty()
         tMyInfo.tTopSetting.selectedNode = UI.Forms.Form_Top.TreeView1.Nodes(0).Nodes(0)
@@ -76,7 +61,7 @@ Public Class DeviceTests
         Assert.True(outside.Length = 0, "Search would broadcast on " & String.Join(", ", outside) & ": run it with bash tests/run only.")
 
         WithUnit(Sub(unit)
-                     Start()
+                     UI.StartAt(1)
                      Btn_Search_Top_Job()
                      Assert.Empty(UI.Messages)
                      Dim tree = UI.Forms.Form_Top.TreeView1
@@ -88,8 +73,8 @@ Public Class DeviceTests
     <Fact>
     Public Sub Add_where_no_unit_listens_reports_not_detected()
         UI.Run(Sub()
-                   Start()
-                   Add("127.000.000.005")
+                   UI.StartAt(1)
+                   UI.AddUnit("127.000.000.005")
                    Assert.Equal({"DWR with your specified IP address is not detected."}, UI.Messages)
                    Assert.Empty(UI.Forms.Form_Top.TreeView1.Nodes)
                End Sub)
@@ -123,8 +108,8 @@ Public Class DeviceTests
     Public Sub Write_of_a_src_then_a_read_gives_back_the_custom_flag_and_the_group()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "DeviceTests.src")
         WithUnit(Sub(unit)
-                     Start()
-                     Add(UNIT_IP)
+                     UI.StartAt(1)
+                     UI.AddUnit(UNIT_IP)
                      Dim written = MakeSrc(path)
                      UI.Answers.Enqueue(path)
                      Btn_Read_Top_Job(DEST_INDEX_0)
@@ -145,8 +130,8 @@ Public Class DeviceTests
     Public Sub Erase_puts_the_factory_plan_back_and_a_read_says_not_customized()
         WithUnit(Sub(unit)
                      unit.Store(CUSTOM_FLAG_ADR) = E_TF_FLAG._TRUE
-                     Start()
-                     Add(UNIT_IP)
+                     UI.StartAt(1)
+                     UI.AddUnit(UNIT_IP)
                      Btn_Erase_Top_Job()
                      ReadProperty()
                      Assert.Equal({"Erasing custom settings is complete." & vbCrLf, "This model is not customized." & vbCrLf}, UI.Messages)
@@ -158,8 +143,8 @@ Public Class DeviceTests
     <Fact>
     Public Sub Erase_of_a_unit_whose_destination_changed_reports_a_mismatch()
         WithUnit(Sub(unit)
-                     Start()
-                     Add(UNIT_IP)
+                     UI.StartAt(1)
+                     UI.AddUnit(UNIT_IP)
                      unit.DestinationCode = 105
                      unit.Store(CUSTOM_FLAG_ADR) = E_TF_FLAG._TRUE
                      Dim shown As String() = Nothing

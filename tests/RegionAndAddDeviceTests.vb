@@ -61,15 +61,9 @@ Public Class RegionAndAddDeviceTests
         unit.Start()
         Try
             UI.Run(Sub()
-                       tMyInfo = Nothing
                        UI.StartAt(1)
-                       For i = 1 To 2
-                           UI.OnForm(Of Form_AddNewDevice)(Sub(f)
-                                                               f.MTxt_IP.Text = "127.000.000.001"
-                                                               f.Btn_OK.PerformClick()
-                                                           End Sub)
-                           Btn_Add_Top_Job()
-                       Next
+                       UI.AddUnit("127.000.000.001")
+                       UI.AddUnit("127.000.000.001")
                        Assert.Equal({"Your specified IP address is already registered."}, UI.Messages)
                        Assert.Equal("DWR-R02D(127.0.0.1)", UI.Forms.Form_Top.TreeView1.Nodes(0).Nodes.Cast(Of TreeNode).Single().Text)
                    End Sub)

@@ -85,6 +85,7 @@ Module UI
 
     ''' <summary>Loads the INI and TV table beside the exe, then the start path of Load_Main_Job up to the main window, as at a start with LocationDispFlag 0.</summary>
     Public Sub StartAt(ByVal location As Integer)
+        tMyInfo = Nothing   ' as in a new process: no unit listed by an earlier test
         RestoreIni()
         SetIni("Location", location.ToString())
         SetIni("LocationDispFlag", "0")
@@ -111,6 +112,15 @@ Module UI
         Dim ini = Path.Combine(ProgramDir, STR_INI_FILE_NAME)
         Dim lines = File.ReadAllLines(ini).Select(Function(l) If(l.StartsWith(key & "="), key & "=" & value, l)).ToArray()
         File.WriteAllText(ini, String.Join(vbCrLf, lines) & vbCrLf)
+    End Sub
+
+    ''' <summary>Add on the main window, typing ip and pressing OK.</summary>
+    Public Sub AddUnit(ByVal ip As String)
+        OnForm(Of Form_AddNewDevice)(Sub(f)
+                                         f.MTxt_IP.Text = ip
+                                         f.Btn_OK.PerformClick()
+                                     End Sub)
+        Btn_Add_Top_Job()
     End Sub
 
     ''' <summary>Cells of the editor's group column cg: the band (DG_Band) and the shown frequency rows (DG_CG).</summary>
