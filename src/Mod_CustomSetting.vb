@@ -211,17 +211,13 @@ err_:
 
     ''' <summary>
     ''' Event 3: the unit's data in EepromData_Read, whose custom block starts at page 0 (the
-    ''' many-band form reads each of its blocks the same way). The progress window, still open
-    ''' under this dialog, is closed first.
+    ''' many-band form reads each of its blocks the same way).
     ''' </summary>
     Private Sub setDispFromEEP(ByVal model As Integer)
         Dim eep() As T_EEPROM_DATA = EepromData_Read
         Dim j As Integer
         Dim name As String = ""
         Dim useBits As Integer
-
-        Form_ProgressBar.Visible = False
-        Form_ProgressBar.Close()
 
         With Form_CustomSetting
             .Text = "Property " + Form_Top.TreeView1.Nodes(tMyInfo.tModelProperty.parentIndex).Nodes(tMyInfo.tModelProperty.childIndex).Text

@@ -41,7 +41,8 @@ L0:
 
     ''' <summary>
     ''' RegionSettingEvent 1 (menu bar) applies the choice at once and reloads in this process. 2
-    ''' (device list) asks first and restarts on a region change. Returns False on any error.
+    ''' (device list) asks first and restarts on a region change. Returns False on any error; at
+    ''' start (1) an error ends the program instead.
     ''' </summary>
     Public Function Btn_OK_RegionSetting_Job()
         Dim radio As RadioButton
@@ -188,12 +189,19 @@ L0:
         Btn_OK_RegionSetting_Job = True
         Exit Function
 L2:
+        ' At start there is no main window to go back to: end with Load_Main_Job's INI file message.
+        If RegionSettingEvent = 1 Then
+            Call SubMsg(E_MSG_INDEX.ERR_INI_FILE, "", Form_Top.Text)
+            End
+        End If
         Btn_OK_RegionSetting_Job = False
     End Function
 
     Public Function Btn_Cancel_RegionSetting_Job()
         On Error GoTo L0
 
+        ' At start there is no main window yet: end as the start's other aborted paths do.
+        If RegionSettingEvent = 1 Then End
         Btn_Cancel_RegionSetting_Job = True
         Exit Function
 L0:

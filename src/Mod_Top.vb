@@ -43,6 +43,10 @@ Partial Module Mod_Top
         InitOpenFileDialog(Form_Top.Text)
         init_disp_treeView_Info()
         init_treeview_info()
+        ' Mono gives a TextBox its own ContextMenu, which would hide the slots' ContextMenuStrip2.
+        For Each txt In {Form_Top.Txt_FileName1, Form_Top.Txt_FileName2, Form_Top.Txt_FileName3, Form_Top.Txt_FileName4, Form_Top.Txt_FileName5}
+            txt.ContextMenu = Nothing
+        Next
         Form_Top.Visible = True
 
         Return True

@@ -57,6 +57,24 @@ Public Class CustomSettingTests
     End Sub
 
     <Fact>
+    Public Sub Create_new_file_leaves_the_main_window_enabled_after_OK_and_after_Cancel()
+        UI.Run(Sub()
+                   UI.StartAt(1)
+                   Dim top = UI.Forms.Form_Top
+                   UI.DetachEnd(top)
+                   top.Show()
+                   NewFile(0, Sub(f) f.Btn_Close.PerformClick())
+                   Dim afterOk = top.Enabled
+                   UI.OnForm(Of Form_ModelSetting)(Sub(m) m.Btn_Cancel.PerformClick())
+                   Btn_New_Top_Job()
+                   Dim afterCancel = top.Enabled
+                   top.Hide()
+                   Assert.True(afterOk, "after OK")
+                   Assert.True(afterCancel, "after Cancel")
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub Save_as_refuses_a_setting_with_nothing_customized()
         UI.Run(Sub()
                    UI.StartAt(1)

@@ -82,35 +82,13 @@ Public Class DeviceTests
 
     '--- Write and Property -------------------------------------------------------------------------
 
-    ''' <summary>
-    ''' A WL .src whose group C01 holds the first four frequencies of band 0, made by the editor's
-    ''' MakeSrcData and WriteSrcFile from Create new file; gives the group as the editor showed it.
-    ''' </summary>
-    Private Shared Function MakeSrc(path As String) As Object()
-        Dim group As Object() = Nothing
-        UI.OnForm(Of Form_ModelSetting)(Sub(m) m.Btn_OK.PerformClick())
-        UI.OnForm(Of Form_CustomSetting)(Sub(f)
-                                             Dim src() As Byte = Nothing
-                                             For r = 0 To 3
-                                                 f.DG_CG.Rows(r).Cells(0).Value = r
-                                             Next
-                                             MakeSrcData(src, DEST_INDEX_0, f.Cmb_CH_Num, f.Txt_Custom_Name, f.Cmb_Custom_Type, f.DG_TV_CH, f.DG_Band, f.DG_CG)
-                                             WriteSrcFile(src, path)
-                                             group = UI.GroupOf(f, 0)
-                                             UI.Answers.Enqueue(DialogResult.No)     ' closing asks to save the change
-                                         End Sub)
-        Btn_New_Top_Job()
-        UI.Messages.Clear()
-        Return group
-    End Function
-
     <Fact>
     Public Sub Write_of_a_src_then_a_read_gives_back_the_custom_flag_and_the_group()
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "DeviceTests.src")
         WithUnit(Sub(unit)
                      UI.StartAt(1)
                      UI.AddUnit(UNIT_IP)
-                     Dim written = MakeSrc(path)
+                     Dim written = UI.MakeSrc(path)
                      UI.Answers.Enqueue(path)
                      Btn_Read_Top_Job(DEST_INDEX_0)
                      Btn_Write_Top_Job()

@@ -128,6 +128,28 @@ Module UI
         Return {f.DG_Band.Rows(0).Cells(cg).Value}.Concat(f.DG_CG.Rows.Cast(Of DataGridViewRow).Where(Function(r) r.Visible).Select(Function(r) r.Cells(cg).Value)).ToArray()
     End Function
 
+    ''' <summary>
+    ''' A WL .src whose group C01 holds the first four frequencies of band 0, made by the editor's
+    ''' MakeSrcData and WriteSrcFile from Create new file; gives the group as the editor showed it.
+    ''' </summary>
+    Public Function MakeSrc(path As String) As Object()
+        Dim group As Object() = Nothing
+        OnForm(Of Form_ModelSetting)(Sub(m) m.Btn_OK.PerformClick())
+        OnForm(Of Form_CustomSetting)(Sub(f)
+                                          Dim src() As Byte = Nothing
+                                          For r = 0 To 3
+                                              f.DG_CG.Rows(r).Cells(0).Value = r
+                                          Next
+                                          MakeSrcData(src, DEST_INDEX_0, f.Cmb_CH_Num, f.Txt_Custom_Name, f.Cmb_Custom_Type, f.DG_TV_CH, f.DG_Band, f.DG_CG)
+                                          WriteSrcFile(src, path)
+                                          group = GroupOf(f, 0)
+                                          Answers.Enqueue(DialogResult.No)     ' closing asks to save the change
+                                      End Sub)
+        Btn_New_Top_Job()
+        Messages.Clear()
+        Return group
+    End Function
+
     Private Sub answerTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles answerTimer.Tick
         Dim top = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Visible AndAlso f.Modal)
         If top Is Nothing Then Return

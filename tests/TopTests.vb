@@ -1,0 +1,48 @@
+''' <summary>
+''' The main window's own jobs: clearing a slot through its right-click menu, and the version.
+''' </summary>
+Public Class TopTests
+
+    Private Shared Sub Raise(c As Control, handler As String, e As EventArgs)
+        GetType(Control).GetMethod(handler, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(c, {e})
+    End Sub
+
+    <Fact>
+    Public Sub Delete_on_a_loaded_slot_clears_its_name_ini_key_and_Property()
+        Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "TopTests.src")
+        UI.Run(Sub()
+                   UI.StartAt(1)
+                   Dim top = UI.Forms.Form_Top
+                   UI.DetachEnd(top)
+                   top.Show()
+                   UI.MakeSrc(path)
+                   UI.Answers.Enqueue(path)
+                   Btn_Read_Top_Job(DEST_INDEX_0)
+                   Assert.Equal(path, IniFileData.loc1src1)
+                   ' Mono's TextBox keeps its own menu in Control.context_menu (its ContextMenu property
+                   ' hides it); that menu would take the right-click instead of ContextMenuStrip2.
+                   Assert.Null(GetType(Control).GetField("context_menu", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(top.Txt_FileName1))
+
+                   Dim right As New MouseEventArgs(MouseButtons.Right, 1, 5, 5, 0)
+                   Raise(top.Txt_FileName1, "OnMouseDown", right)
+                   Raise(top.Txt_FileName1, "OnMouseUp", right)
+                   Raise(top.ContextMenuStrip2, "OnClick", EventArgs.Empty)
+                   top.ContextMenuStrip2.Close()
+                   top.Hide()
+                   Assert.Equal("", top.Txt_FileName1.Text)
+                   Assert.False(top.Btn_Property1.Enabled)
+                   Assert.Equal("", IniFileData.loc1src1)
+                   Assert.Contains("Loc1src1=", IO.File.ReadAllLines(IO.Path.Combine(UI.ProgramDir, STR_INI_FILE_NAME)))
+               End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub GUI_version_shows_the_version_and_its_date()
+        UI.Run(Sub()
+                   Menu_GUIVersion_Job()
+                   Assert.Contains("GUI Version: " & STR_GUI_VERSION, Assert.Single(UI.Messages))
+                   Assert.Contains("Date: " & STR_VER_DATE, UI.Messages(0))
+               End Sub)
+    End Sub
+
+End Class
