@@ -60,9 +60,7 @@ Public Class CustomSettingTests
     Public Sub Create_new_file_leaves_the_main_window_enabled_after_OK_and_after_Cancel()
         UI.Run(Sub()
                    UI.StartAt(1)
-                   Dim top = UI.Forms.Form_Top
-                   UI.DetachEnd(top)
-                   top.Show()
+                   Dim top = UI.ShowTop()
                    NewFile(0, Sub(f) f.Btn_Close.PerformClick())
                    Dim afterOk = top.Enabled
                    UI.OnForm(Of Form_ModelSetting)(Sub(m) m.Btn_Cancel.PerformClick())

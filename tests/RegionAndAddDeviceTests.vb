@@ -7,10 +7,6 @@ Imports ReceiverStandIn
 ''' </summary>
 Public Class RegionAndAddDeviceTests
 
-    Private Shared Function IniLines() As String()
-        Return File.ReadAllLines(Path.Combine(UI.ProgramDir, STR_INI_FILE_NAME))
-    End Function
-
     <Fact>
     Public Sub Ok_at_start_saves_the_region_and_opens_the_main_window_with_its_plans()
         UI.Run(Sub()
@@ -29,8 +25,8 @@ Public Class RegionAndAddDeviceTests
                    UI.Forms.Form_Top.Hide()
                    UI.Forms.Form_Top = Nothing
                    Assert.Empty(UI.Messages)
-                   Assert.Contains("Location=3", IniLines())
-                   Assert.Contains("LocationDispFlag=0", IniLines())
+                   Assert.Contains("Location=3", UI.IniLines())
+                   Assert.Contains("LocationDispFlag=0", UI.IniLines())
                    Assert.True(shown)
                    Assert.Equal("CE3338", slot1)
                    Assert.Equal(4, tMyInfo.tDest.Length)
@@ -50,8 +46,8 @@ Public Class RegionAndAddDeviceTests
                                                    End Sub)
                    Menu_RegionSetting_Job()
                    Assert.Empty(UI.Messages)
-                   Assert.Contains("Location=1", IniLines())
-                   Assert.Contains("LocationDispFlag=1", IniLines())
+                   Assert.Contains("Location=1", UI.IniLines())
+                   Assert.Contains("LocationDispFlag=1", UI.IniLines())
                End Sub)
     End Sub
 

@@ -101,11 +101,23 @@ Module UI
         If m IsNot Nothing Then RemoveHandler f.FormClosing, DirectCast([Delegate].CreateDelegate(GetType(FormClosingEventHandler), f, m), FormClosingEventHandler)
     End Sub
 
+    ''' <summary>Shows the main window (after StartAt) as a person sees it, with its End on closing detached.</summary>
+    Public Function ShowTop() As Form_Top
+        DetachEnd(Forms.Form_Top)
+        Forms.Form_Top.Show()
+        Return Forms.Form_Top
+    End Function
+
     ''' <summary>Puts the shipped INI back beside the exe (a copy is kept at the first call of a run).</summary>
     Public Sub RestoreIni()
         Dim ini = Path.Combine(ProgramDir, STR_INI_FILE_NAME)
         If File.Exists(ini & ".orig") Then File.Copy(ini & ".orig", ini, True) Else File.Copy(ini, ini & ".orig")
     End Sub
+
+    ''' <summary>The lines of the INI beside the exe.</summary>
+    Public Function IniLines() As String()
+        Return File.ReadAllLines(Path.Combine(ProgramDir, STR_INI_FILE_NAME))
+    End Function
 
     ''' <summary>Sets one key of the INI beside the exe.</summary>
     Public Sub SetIni(ByVal key As String, ByVal value As String)

@@ -12,9 +12,7 @@ Public Class TopTests
         Dim path As String = IO.Path.Combine(IO.Path.GetTempPath(), "TopTests.src")
         UI.Run(Sub()
                    UI.StartAt(1)
-                   Dim top = UI.Forms.Form_Top
-                   UI.DetachEnd(top)
-                   top.Show()
+                   Dim top = UI.ShowTop()
                    UI.MakeSrc(path)
                    UI.Answers.Enqueue(path)
                    Btn_Read_Top_Job(DEST_INDEX_0)
@@ -32,7 +30,7 @@ Public Class TopTests
                    Assert.Equal("", top.Txt_FileName1.Text)
                    Assert.False(top.Btn_Property1.Enabled)
                    Assert.Equal("", IniFileData.loc1src1)
-                   Assert.Contains("Loc1src1=", IO.File.ReadAllLines(IO.Path.Combine(UI.ProgramDir, STR_INI_FILE_NAME)))
+                   Assert.Contains("Loc1src1=", UI.IniLines())
                End Sub)
     End Sub
 
