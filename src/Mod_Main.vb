@@ -49,6 +49,8 @@ Module Mod_Main
             '------------------------------------------------------------------------------
             RegionSettingEvent = 1
             Form_RegionSetting.ShowDialog()
+            ' Left without a successful OK (Cancel, or the window's own close): no main window, so end.
+            If Form_Top.Visible = False Then End
         Else
             '------------------------------------------------------------------------------
             '   Region Setting 無表示は Main 表示へ   '2010.11.11

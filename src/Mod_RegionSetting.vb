@@ -200,8 +200,6 @@ L2:
     Public Function Btn_Cancel_RegionSetting_Job()
         On Error GoTo L0
 
-        ' At start there is no main window yet: end as the start's other aborted paths do.
-        If RegionSettingEvent = 1 Then End
         Btn_Cancel_RegionSetting_Job = True
         Exit Function
 L0:
