@@ -40,16 +40,15 @@ Module Mod_Main
         '------------------------------------------------------------------------------
         If ReadIniFile() = False Then GoTo CatchSub
 
-        ' Only 0 and 1 reach this point. A value of 1 opens the region dialog modally, and this
-        ' sub returns once the dialog closes. A value of 0 loads the tables and opens the main
-        ' window directly.
+        ' Only 0 and 1 reach this point. A value of 1 opens the region dialog modally; once it
+        ' closes, this sub returns if its OK opened the main window and ends the program otherwise.
+        ' A value of 0 loads the tables and opens the main window directly.
         If IniFileData.selLocDisp = 1 Then
             '------------------------------------------------------------------------------
             '   Region Setting 表示
             '------------------------------------------------------------------------------
             RegionSettingEvent = 1
             Form_RegionSetting.ShowDialog()
-            ' Left without a successful OK (Cancel, or the window's own close): no main window, so end.
             If Form_Top.Visible = False Then End
         Else
             '------------------------------------------------------------------------------
