@@ -337,7 +337,7 @@ Public Class Form_CustomSetting
                 End If
             Else
                 For i = 0 To 11
-                    tMyInfo.tUiInfo.backAllCustomChannel_ValueChange(freqIndex) = False
+                    tMyInfo.tUiInfo.backAllCustomChannel_ValueChange(i) = False
                 Next
             End If
         End If

@@ -505,7 +505,7 @@ Public Class Form_Top
                         ' The row index is set before Show, so the delete handler knows which file
                         ' name to clear.
                         selectedMouseDownTextBoxIndex = 0
-                        ContextMenuStrip2.Show()
+                        ContextMenuStrip2.Show(Txt_FileName1, New Point(e.X, e.Y))
                     End If
                 End If
             End If
@@ -526,7 +526,7 @@ Public Class Form_Top
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
                         selectedMouseDownTextBoxIndex = 1
-                        ContextMenuStrip2.Show()
+                        ContextMenuStrip2.Show(Txt_FileName2, New Point(e.X, e.Y))
                     End If
                 End If
             End If
@@ -547,7 +547,7 @@ Public Class Form_Top
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
                         selectedMouseDownTextBoxIndex = 2
-                        ContextMenuStrip2.Show()
+                        ContextMenuStrip2.Show(Txt_FileName3, New Point(e.X, e.Y))
                     End If
                 End If
             End If
@@ -568,7 +568,7 @@ Public Class Form_Top
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
                         selectedMouseDownTextBoxIndex = 3
-                        ContextMenuStrip2.Show()
+                        ContextMenuStrip2.Show(Txt_FileName4, New Point(e.X, e.Y))
                     End If
                 End If
             End If
@@ -589,7 +589,7 @@ Public Class Form_Top
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
                         selectedMouseDownTextBoxIndex = 4
-                        ContextMenuStrip2.Show()
+                        ContextMenuStrip2.Show(Txt_FileName5, New Point(e.X, e.Y))
                     End If
                 End If
             End If

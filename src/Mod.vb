@@ -25,7 +25,8 @@ Module Mod_Ethernet
 
 #Region "E-Thernet关联Parameters"
     ''' <summary>
-    ''' Replaced on every send, so one UDP exchange is in flight at a time.
+    ''' Replaced on every send, the previous client closed first, so one UDP exchange is in
+    ''' flight at a time.
     ''' </summary>
     Public S As UDPState
     Public UdpRcvSize As Integer
@@ -77,6 +78,7 @@ Module Mod_Ethernet
     Public Function UdpSendPacketUnicast(ByVal ipAdr As IPAddress, ByVal sndData() As Byte, ByVal sndSize As Integer, ByRef pRcvData() As Byte, ByRef pRcvSize As Integer) As Boolean
         Dim udpClnt As UdpClient
         Dim sndError As Boolean = True
+        If S IsNot Nothing Then S.u.Close()
         S = New UDPState
         S.e = New IPEndPoint(ipAdr, UDP_APL_DEST_PORT)
         S.u = New UdpClient
@@ -110,6 +112,7 @@ Module Mod_Ethernet
         Dim sndError As Boolean = True
         Dim rcvState As Integer = 0
         Dim pRes2 As IAsyncResult = Nothing
+        If S IsNot Nothing Then S.u.Close()
         S = New UDPState
         S.e = New IPEndPoint(ipAdr, UDP_APL_DEST_PORT)
         S.u = New UdpClient
@@ -234,7 +237,14 @@ Module Mod_Ethernet
         'UDP Uni-Cast用Callback
         Dim u As UdpClient = CType(AR.AsyncState, UDPState).u
         Dim e As IPEndPoint = CType(AR.AsyncState, UDPState).e
-        Dim rData() As Byte = u.EndReceive(AR, e)
+        Dim rData() As Byte
+        ' A reset from the unit, or the client closed by the next send, ends the receive with an
+        ' error; UdpRcvState then stays pending and the waiting command times out.
+        Try
+            rData = u.EndReceive(AR, e)
+        Catch ex As Exception
+            Exit Sub
+        End Try
         Dim dataDst As IPAddress = e.Address
         Dim cntId As Integer
 
@@ -299,11 +309,11 @@ Module Mod_Ethernet
                 End Try
             End With
         Loop
-        ping = Nothing
+        ping.Dispose()
         ConnectTarget = True
         Exit Function
 RET_ERR:
-        ping = Nothing
+        ping.Dispose()
         ConnectTarget = False
     End Function
 
@@ -336,6 +346,7 @@ RET_ERR:
         Dim readSize As Integer
         Dim state As Integer = 0
         Dim totalReadSize As Integer = 0
+        Dim headReadSize As Integer = 0
         ' A read or write stalled for 10 seconds throws and the call returns False.
         objTcpClient.SendTimeout = 10000
         objTcpClient.ReceiveTimeout = 10000
@@ -352,9 +363,12 @@ RET_ERR:
                                     Case E_TCP_SND_TYPE.BOOT
                                         ' The header carries the payload length: 4 bytes with
                                         ' length in bytes 2 and 3 for boot, 7 bytes with length in
-                                        ' bytes 5 and 6 for application.
-                                        readSize = .Read(pRcvData, 0, GET_RCV_SIZE_BOOT)
-                                        If readSize = GET_RCV_SIZE_BOOT Then
+                                        ' bytes 5 and 6 for application. It may come in several
+                                        ' reads; a read of zero bytes means the peer closed.
+                                        readSize = .Read(pRcvData, headReadSize, GET_RCV_SIZE_BOOT - headReadSize)
+                                        If readSize <= 0 Then GoTo RET_ERR
+                                        headReadSize = headReadSize + readSize
+                                        If headReadSize = GET_RCV_SIZE_BOOT Then
                                             rcvSizeRef = CType(pRcvData(2) * 256, UInt16) + CType(pRcvData(3), UInt16)
                                             ' Refuses a declared length that would not fit in the
                                             ' caller's buffer after the header.
@@ -364,8 +378,10 @@ RET_ERR:
                                             state = 1
                                         End If
                                     Case E_TCP_SND_TYPE.APL
-                                        readSize = .Read(pRcvData, 0, GET_RCV_SIZE_APL)
-                                        If readSize = GET_RCV_SIZE_APL Then
+                                        readSize = .Read(pRcvData, headReadSize, GET_RCV_SIZE_APL - headReadSize)
+                                        If readSize <= 0 Then GoTo RET_ERR
+                                        headReadSize = headReadSize + readSize
+                                        If headReadSize = GET_RCV_SIZE_APL Then
                                             rcvSizeRef = CType(pRcvData(5) * 256, UInt16) + CType(pRcvData(6), UInt16)
                                             If GET_RCV_SIZE_APL + rcvSizeRef > pRcvData.Length Then
                                                 GoTo RET_ERR

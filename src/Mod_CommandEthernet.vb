@@ -455,15 +455,16 @@ L_EXIT_FAILURE:
 						End If
 					Case 0
 						' &H41 is CMD_ACK. The loop copies UBound(pDataDetail) + 1 bytes from byte
-						' 7, so the caller sizes the array to the reply it expects.
+						' 7, so the caller sizes the array to the reply it expects. Any other reply
+						' (a NAK) fails the request.
 						If UdpRcvData(3) = &H41 Then
 							For pPos = 0 To UBound(pDataDetail)
 								pDataDetail(pPos) = UdpRcvData(7 + pPos)
 							Next
 							seqNo = incSeqNo(seqNo)
 							pE = True
-							GoTo L_EXIT_SUCCESS
 						End If
+						GoTo L_EXIT_SUCCESS
 				End Select
 			Loop
 		End If

@@ -241,12 +241,14 @@ END_FUNC:
                      Mod_Top.E_MODEL_TYPE_INDEX.DWR_P01DN_USB
                     ' RxBuffer still holds the last reply, so ACK_NG at offset 3 means the device
                     ' refused the command (NAK), and anything else counts as NG. Only the receiver
-                    ' models are sorted this way.
+                    ' models are sorted this way; a transmitter model's failure is NG.
                     If RxBuffer(3) = ACK_NG Then
                         uRet = E_RET_USB.NAK
                     Else
                         uRet = E_RET_USB.NG
                     End If
+                Case Else
+                    uRet = E_RET_USB.NG
             End Select
             CloseComPort()
         Else

@@ -437,8 +437,10 @@ err_:
         With Form_CustomSettingManyBandBlock.TabControl1
             ' Drawing through CreateGraphics is lost on the next repaint, so this must run again
             ' after each paint. The two rectangles share the edge at y = 52.
-            .TabPages(tabIndex).CreateGraphics.DrawRectangle(p, 11, 11, 686, 41)
-            .TabPages(tabIndex).CreateGraphics.DrawRectangle(p, 11, 52, 686, 566)
+            Using g As Graphics = .TabPages(tabIndex).CreateGraphics
+                g.DrawRectangle(p, 11, 11, 686, 41)
+                g.DrawRectangle(p, 11, 52, 686, 566)
+            End Using
         End With
 
         p.Dispose()

@@ -226,7 +226,7 @@ CatchSub:
         '============================================================
         '   パラメーターチェック
         '============================================================
-        If tData.location <= 0 Or tData.location > 5 Then GoTo CatchFunction
+        If tData.location <= 0 Or tData.location > 4 Then GoTo CatchFunction
 
         '------------------------------------------------------------
         '   2010.11.11

@@ -966,8 +966,10 @@ ErrMsg:
     Public Sub DrawRectangle_SettingCustomGroup()
         Dim myPen As System.Drawing.Pen = New System.Drawing.Pen(System.Drawing.Color.Black, 1)
         With Form_SettingCustomGroup
-            .CreateGraphics.DrawRectangle(myPen, 16, 44, 527, 64)
-            .CreateGraphics.DrawRectangle(myPen, 16, 108, 527, 352)
+            Using g As System.Drawing.Graphics = .CreateGraphics
+                g.DrawRectangle(myPen, 16, 44, 527, 64)
+                g.DrawRectangle(myPen, 16, 108, 527, 352)
+            End Using
         End With
         'オブジェクトの破棄
         myPen.Dispose()

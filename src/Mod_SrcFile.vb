@@ -730,6 +730,8 @@ ERR_MakeUpdateDataFromByteArray:
 
 
         On Error GoTo ERR_DeleteUpdateData
+        ' The file's location, kept for the EEPROM check below before tUpdate is cleared.
+        Dim location As Byte = tMyInfo.tDest(intNum).tUpdate.location
         'カスタムフラグ設定
         tMyInfo.tDest(intNum).tUpdate.customFlag = 0
         'カスタムバンド名設定
@@ -765,7 +767,7 @@ ERR_MakeUpdateDataFromByteArray:
         Next
 
         'ここでEEPROMチェックを行う。
-        Select Case tMyInfo.tDest(intNum).tUpdate.location
+        Select Case location
             Case USE_LOCATION_1
                 Select Case destIndex
                     Case DEST_INDEX_JB, DEST_INDEX_JAB, DEST_INDEX_J34B

@@ -615,6 +615,10 @@ ERR_:
 
         Exit Function
 ERR_:
+        Call CloseComPort()
+        If bolOpen = True Then
+            Call DisconnectTarget()
+        End If
         Read_Job = False
 
     End Function
@@ -928,7 +932,9 @@ ERR_:
         With Form_Top
             ' Drawn on a temporary Graphics, so the line is lost when the form repaints and must
             ' be drawn again.
-            .CreateGraphics.DrawLine(p, 0, 423, 737, 423)
+            Using g As Graphics = .CreateGraphics
+                g.DrawLine(p, 0, 423, 737, 423)
+            End Using
         End With
 
         p.Dispose()

@@ -530,8 +530,9 @@ Partial Module Mod_Top
                                         nocon = True
                                         ' Steps run in order: connect, boot entry, channel plan
                                         ' write, reboot. Each runs only if the one before
-                                        ' succeeded, and a failure from boot entry onward is
-                                        ' recorded as ERR_RESET.
+                                        ' succeeded; a failed write is recorded as
+                                        ' ERR_WRITE_EEPROM, a failed boot entry or reboot as
+                                        ' ERR_RESET.
                                         If BootEntryJob(tMyInfo.tComEther(now_Number_Ether).ipAdr, ether_port) Then 'BOOT世界
 
                                             If Write_Ch_Plan_Ether(EepromData_Erase) Then
@@ -547,7 +548,7 @@ Partial Module Mod_Top
                                                 End If
 
                                             Else
-                                                tResult(totalNumOfUSB + now_Number_Ether).result = RESULT_INFO.ERR_RESET
+                                                tResult(totalNumOfUSB + now_Number_Ether).result = RESULT_INFO.ERR_WRITE_EEPROM
                                                 tResult(totalNumOfUSB + now_Number_Ether).device = model
                                                 flg = False '失敗したらフラグを立てておいて
                                             End If

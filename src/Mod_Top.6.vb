@@ -284,7 +284,7 @@ Partial Module Mod_Top
                                             Write_Job = E_WRITE_RET.NG
                                         End If
                                     Else
-                                        tResult(usbCnt + i).result = CInt(E_RESULT.ERR_RESET)
+                                        tResult(usbCnt + i).result = CInt(E_RESULT.ERR_WRITE)
                                         tResult(usbCnt + i).device = strDevice
                                         Write_Job = E_WRITE_RET.NG
                                     End If
@@ -330,7 +330,10 @@ Partial Module Mod_Top
         Exit Function
 
 ErrTrap:
-        Write_Job = E_WRITE_RET.OK
+        ' An error ends the job as failed, with the port or connection it had open closed.
+        Mod_SerialPort.CloseComPort()
+        Mod_Ethernet.DisconnectTarget()
+        Write_Job = E_WRITE_RET.NG
         Exit Function
     End Function
 

@@ -279,6 +279,7 @@ Bye:
             Update_Enabled_Write_and_Erase_Info()
             ChangeToDisabledForPropertyButton(destIndex)
         End With
+        Return True
 
 Bye:
     End Function

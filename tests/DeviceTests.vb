@@ -71,12 +71,29 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
-    Public Sub Add_where_no_unit_listens_reports_not_detected()
+    Public Sub Add_reports_not_detected_where_no_unit_listens_or_it_refuses_or_drops_and_reads_split_replies()
+        Const NOT_DETECTED As String = "DWR with your specified IP address is not detected."
         UI.Run(Sub()
                    UI.StartAt(1)
-                   UI.AddUnit("127.000.000.005")
-                   Assert.Equal({"DWR with your specified IP address is not detected."}, UI.Messages)
-                   Assert.Empty(UI.Forms.Form_Top.TreeView1.Nodes)
+                   UI.AddUnit(UNIT_IP)
+                   ' The next Add closes the UDP client whose receive this one left pending.
+                   Dim unit = StartUnit()
+                   Try
+                       unit.RefuseConnection = True
+                       UI.AddUnit(UNIT_IP)
+                       unit.RefuseConnection = False
+                       unit.DropReplies = True
+                       UI.AddUnit(UNIT_IP)
+                       Assert.Equal({NOT_DETECTED, NOT_DETECTED, NOT_DETECTED}, UI.Messages)
+                       Assert.Empty(UI.Forms.Form_Top.TreeView1.Nodes)
+
+                       unit.DropReplies = False
+                       unit.SplitReplies = True
+                       UI.AddUnit(UNIT_IP)
+                       Assert.Equal("DWR-R02D(127.0.0.1)", UI.Forms.Form_Top.TreeView1.Nodes(0).Nodes.Cast(Of TreeNode).Single().Text)
+                   Finally
+                       unit.Stop()
+                   End Try
                End Sub)
     End Sub
 

@@ -33,6 +33,11 @@ Public Class ReceiverUnit
     Public InSelfProgram As Boolean
     ' One line per request when set (the console program sets Console.Out).
     Public Trace As IO.TextWriter
+    ' Faults a unit or its network may show: a NAK to the connection request (0B), each TCP 51000
+    ' reply's header sent in two parts, or the 51000 connection closed instead of a reply.
+    Public RefuseConnection As Boolean
+    Public SplitReplies As Boolean
+    Public DropReplies As Boolean
 
     Private udp As UdpClient
     Private ReadOnly listeners As New List(Of TcpListener)
@@ -125,11 +130,12 @@ Public Class ReceiverUnit
                 Case &HB : data = New Byte() {}              ' connection request
                 Case Else : Continue Do
             End Select
-            Dim rep() As Byte = AplReply(req, True, data)
+            Dim ok As Boolean = Not (req(4) = &HB AndAlso RefuseConnection)
+            Dim rep() As Byte = AplReply(req, ok, data)
             Dim sum As Integer = CheckSum(rep, rep.Length)
             rep = rep.Concat(New Byte() {sum \ 256, sum Mod 256}).ToArray()
             udp.Send(rep, rep.Length, from)
-            Log("UDP " & from.ToString() & " cmd " & req(4).ToString("X2") & " -> ACK")
+            Log("UDP " & from.ToString() & " cmd " & req(4).ToString("X2") & " -> " & If(ok, "ACK", "NAK"))
         Loop
     End Sub
 
@@ -181,10 +187,10 @@ Public Class ReceiverUnit
     End Function
 
     ' TCP 51000: 01 SEQ 00 RW CMD LH LL data.. CKH CKL -> 01 SEQ 00 ACK CMD LH LL data, no more bytes
-    ' than the length says, in one write (the program reads the 7-byte header in one Read).
+    ' than the length says (the next reply follows right after it).
     Private Function ServeApl(s As NetworkStream) As Boolean
         Dim head() As Byte = ReadFully(s, 7)
-        If head Is Nothing Then Return False
+        If head Is Nothing OrElse DropReplies Then Return False
         Dim rest() As Byte = ReadFully(s, head(5) * 256 + head(6) + 2)
         If rest Is Nothing Then Return False
         Dim req() As Byte = head.Concat(rest).ToArray()
@@ -198,7 +204,13 @@ Public Class ReceiverUnit
             End Select
         End If
         Dim rep() As Byte = AplReply(req, data IsNot Nothing, If(data, New Byte() {}))
-        s.Write(rep, 0, rep.Length)
+        If SplitReplies Then
+            s.Write(rep, 0, 3)
+            Thread.Sleep(100)
+            s.Write(rep, 3, rep.Length - 3)
+        Else
+            s.Write(rep, 0, rep.Length)
+        End If
         Log("TCP " & APL_PORT & " cmd " & req(4).ToString("X2") & " -> " & If(data IsNot Nothing, "ACK", "NAK"))
         Return True
     End Function
