@@ -76,7 +76,7 @@ Public Class DeviceTests
         UI.Run(Sub()
                    UI.StartAt(1)
                    UI.AddUnit(UNIT_IP)
-                   ' The next Add closes the UDP client whose receive this one left pending.
+                   ' No unit listened yet: the next Add closes the UDP client whose receive this one left pending.
                    Dim unit = StartUnit()
                    Try
                        unit.RefuseConnection = True
