@@ -9,7 +9,7 @@ Imports ReceiverStandIn
 Public Class DeviceTests
 
     Private Const UNIT_IP As String = "127.000.000.001"
-    ' Custom flag of a 2K image: page 3, byte 14 (Mod_Top.11 getResultCustomFlagFromEepRead).
+    ' Custom flag of a 2K image: page 3, byte 14 (getResultCustomFlagFromEepRead).
     Private Const CUSTOM_FLAG_ADR As Integer = &H26E
 
     ''' <summary>The factory plan of a WL unit, as Erase_Job builds it (getResourseType gives TYPE_WL_V2).</summary>

@@ -53,7 +53,7 @@ Public Class ReceiverUnit
         Next
     End Sub
 
-    ' Boot port the program connects to for a model code (Mod_Top.5/6/11); 0 for other codes.
+    ' Boot port the program connects to for a model code; 0 for other codes.
     Public Shared Function BootPort(model As Byte) As Integer
         Select Case model
             Case 1 : Return 50000
