@@ -60,7 +60,7 @@ Bye:
         On Error GoTo Bye
 
         ' Set before the modal dialog opens; ShowDialog blocks until the dialog closes.
-        RegionSettingEvent = 2
+        RegionSettingEvent = EVT_REGION_SETTING_MENU
         Form_RegionSetting.ShowDialog()
         Return True
 
@@ -84,7 +84,7 @@ Bye:
 
         ' ProgressEvent is set before ShowDialog, so the progress dialog can see which job to run;
         ' 3 is used for search, 4 for erase, 5 for write and 2 for the context menu.
-        ProgressEvent = 3
+        ProgressEvent = EVT_PROGRESS_SEARCH
         ' TopMost keeps the progress dialog above other windows while it runs.
         Form_ProgressBar.TopMost = True
         Form_ProgressBar.ShowDialog()
@@ -191,8 +191,8 @@ Bye:
 
         ' These settings are made before ShowDialog so the dialog opens for this slot and in this
         ' display state.
-        CustomSettingEvent = 2
-        CustomGP_DispState = 2
+        CustomSettingEvent = EVT_CUSTOM_SETTING_FILE_READ
+        CustomGP_DispState = STS_DISP_CG_SETTING_FILE_READ
         ' Records which slot the Property dialog opened for.
         tMyInfo.tModelSetting.selectedIndex = index
         Form_CustomSetting.Visible = False
@@ -208,7 +208,7 @@ Bye:
     Public Function Btn_Erase_Top_Job() As Boolean
         On Error GoTo Bye
 
-        ProgressEvent = 4
+        ProgressEvent = EVT_PROGRESS_ERASE
         Form_ProgressBar.TopMost = True
         Form_ProgressBar.ShowDialog()
         Return True
@@ -221,7 +221,7 @@ Bye:
     Public Function Btn_Write_Top_Job() As Boolean
         On Error GoTo Bye
 
-        ProgressEvent = 5
+        ProgressEvent = EVT_PROGRESS_WRITE
         Form_ProgressBar.TopMost = True
         Form_ProgressBar.ShowDialog()
         Return True
@@ -248,7 +248,7 @@ Bye:
 
         ' Unlike search, erase and write, this path hides the dialog before showing it and does
         ' not make it TopMost.
-        ProgressEvent = 2
+        ProgressEvent = EVT_PROGRESS_MODEL_PROPERTY
         ' ShowDialog throws if the form is already visible, so it is hidden first.
         Form_ProgressBar.Visible = False
         Form_ProgressBar.ShowDialog()
@@ -297,9 +297,9 @@ Bye:
         With Form_Top
             ' Only KibanType 0 gets its own title; every other value uses the plain title.
             Select Case (KibanType)
-                Case 0
+                Case KIBAN_GENRI
                     .Text = "MELMELOR Custom setting tool for 原理試作基板"
-                Case 1
+                Case KIBAN_SEISANSHISAKU
                     .Text = "MELMELOR Custom setting tool"
                 Case Else
                     .Text = "MELMELOR Custom setting tool"
@@ -315,7 +315,7 @@ Bye:
             ' four and 4 shows one. Any other value matches no case, so no slot is shown or hidden
             ' and the ini file is not written.
             Select Case (IniFileData.location)
-                Case 1
+                Case E_LOCATION.JAPAN
                     ' The label text for a slot comes from LD_Table at the region row and the slot
                     ' column.
                     .Lbl_Dest1.Text = LD_Table(selectedIndex, DEST_INDEX_0)
@@ -456,7 +456,7 @@ Bye:
                     ' Saves the ini data so that paths cleared above for rejected files stay
                     ' cleared on the next start.
                     WriteIniFile(IniFileData)
-                Case 2
+                Case E_LOCATION.USA
                     .Lbl_Dest1.Text = LD_Table(selectedIndex, DEST_INDEX_0)
                     If (IniFileData.loc2src1 <> "") Then
                         If (ReadSrcFile(SrcFileStream, IniFileData.loc2src1) = True) Then
@@ -547,7 +547,7 @@ Bye:
                     .Btn_Read5.Visible = False
                     .Btn_Property5.Visible = False
                     WriteIniFile(IniFileData)
-                Case 3
+                Case E_LOCATION.EUROPE
                     .Lbl_Dest1.Text = LD_Table(selectedIndex, DEST_INDEX_0)
                     If (IniFileData.loc3src1 <> "") Then
                         If (ReadSrcFile(SrcFileStream, IniFileData.loc3src1) = True) Then
@@ -657,7 +657,7 @@ Bye:
                     .Btn_Read5.Visible = False
                     .Btn_Property5.Visible = False
                     WriteIniFile(IniFileData)
-                Case 4
+                Case E_LOCATION.CHINA
                     .Lbl_Dest1.Text = LD_Table(selectedIndex, DEST_INDEX_0)
                     If (IniFileData.loc4src1 <> "") Then
                         If (ReadSrcFile(SrcFileStream, IniFileData.loc4src1) = True) Then
@@ -756,15 +756,15 @@ Bye:
     Public Sub ChangeToDisabledForPropertyButton(ByVal destIndex As Integer)
         With Form_Top
             Select Case (destIndex)
-                Case 0
+                Case DEST_INDEX_0
                     .Btn_Property1.Enabled = False
-                Case 1
+                Case DEST_INDEX_1
                     .Btn_Property2.Enabled = False
-                Case 2
+                Case DEST_INDEX_2
                     .Btn_Property3.Enabled = False
-                Case 3
+                Case DEST_INDEX_3
                     .Btn_Property4.Enabled = False
-                Case 4
+                Case DEST_INDEX_4
                     .Btn_Property5.Enabled = False
             End Select
         End With
