@@ -127,14 +127,14 @@ Bye:
     ''' </summary>
     Public Function Btn_Read_Top_Job(ByVal index As Integer) As Boolean
         On Error GoTo Bye
-        Dim destIndex As Integer
+        Dim locationIndex As Integer
         Dim SrcFileStream() As Byte
         Dim fRet As Boolean
         Dim eRet As E_RESULT
 
         ' The region setting runs from 1 to 4, so subtracting one gives the zero-based row of
         ' LD_Table; this value is the region row, not the slot, and the slot comes in as index.
-        destIndex = IniFileData.location - 1
+        locationIndex = IniFileData.location - 1
         SrcFileStream = Nothing
 
         With Form_Top
@@ -152,7 +152,7 @@ Bye:
                                 ' These run only when the file passed both checks. The button
                                 ' updates come last because Update_Enabled_BtnWrite_and_BtnErase
                                 ' reads the tree info that the earlier steps refresh.
-                                Add_Remove_Asterisk(destIndex, index, SrcFileStream)
+                                Add_Remove_Asterisk(locationIndex, index, SrcFileStream)
                                 MakeUpdateDataFromByteArray(index, SrcFileStream)
                                 Update_Disp_Top(index, .OpenFileDialog1.FileName)
                                 Update_TreeViewFont_For_ReadAndSave(.TreeView1, index)
