@@ -35,7 +35,7 @@ Partial Module Mod_Top
     Next i
 
     Select Case IniFileData.location
-      Case 1 '仮location
+      Case E_LOCATION.JAPAN '仮location
 
         Dim USB_Dest_Max As Integer
         Dim USB_i_line As String
@@ -99,7 +99,7 @@ Partial Module Mod_Top
 
         End If
 
-      Case 2 '仮location
+      Case E_LOCATION.USA '仮location
 
         Dim USB_Dest_Max As Integer
         Dim USB_i_line As String
@@ -141,7 +141,7 @@ Partial Module Mod_Top
 
         End If
 
-      Case 3 '仮location
+      Case E_LOCATION.EUROPE '仮location
 
         Dim USB_Dest_Max As Integer
         Dim USB_i_line As String
@@ -187,7 +187,7 @@ Partial Module Mod_Top
 
         End If
 
-      Case 4 '仮location
+      Case E_LOCATION.CHINA '仮location
 
         Dim USB_Dest_Max As Integer
         Dim USB_i_line As String
@@ -255,27 +255,27 @@ Partial Module Mod_Top
       ' Slots 0 to 4 are drawn whatever the location. Only the slots stored below are kept in the
       ' settings.
       Select Case destIndex
-        Case 0
+        Case DEST_INDEX_0
           .Btn_Property1.Enabled = True
           .Txt_FileName1.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName1, strPath)
           'ini情報は省略
-        Case 1
+        Case DEST_INDEX_1
           .Btn_Property2.Enabled = True
           .Txt_FileName2.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName2, strPath)
           'ini情報は省略
-        Case 2
+        Case DEST_INDEX_2
           .Btn_Property3.Enabled = True
           .Txt_FileName3.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName3, strPath)
           'ini情報は省略
-        Case 3
+        Case DEST_INDEX_3
           .Btn_Property4.Enabled = True
           .Txt_FileName4.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName4, strPath)
           'ini情報は省略
-        Case 4
+        Case DEST_INDEX_4
           .Btn_Property5.Enabled = True
           .Txt_FileName5.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName5, strPath)
@@ -287,45 +287,45 @@ Partial Module Mod_Top
       Select Case top_location
         ' Stored slots per location are: 1 has five, 2 has three, 3 has four, 4 has one. A
         ' destIndex past these is shown on screen but not written to the settings.
-        Case 1
+        Case E_LOCATION.JAPAN
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc1src1 = strPath
-            Case 1
+            Case DEST_INDEX_1
               IniFileData.loc1src2 = strPath
-            Case 2
+            Case DEST_INDEX_2
               IniFileData.loc1src3 = strPath
-            Case 3
+            Case DEST_INDEX_3
               IniFileData.loc1src4 = strPath
-            Case 4
+            Case DEST_INDEX_4
               IniFileData.loc1src5 = strPath
             Case Else
           End Select
-        Case 2
+        Case E_LOCATION.USA
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc2src1 = strPath
-            Case 1
+            Case DEST_INDEX_1
               IniFileData.loc2src2 = strPath
-            Case 2
+            Case DEST_INDEX_2
               IniFileData.loc2src3 = strPath
             Case Else
           End Select
-        Case 3
+        Case E_LOCATION.EUROPE
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc3src1 = strPath
-            Case 1
+            Case DEST_INDEX_1
               IniFileData.loc3src2 = strPath
-            Case 2
+            Case DEST_INDEX_2
               IniFileData.loc3src3 = strPath
-            Case 3
+            Case DEST_INDEX_3
               IniFileData.loc3src4 = strPath
             Case Else
           End Select
-        Case 4
+        Case E_LOCATION.CHINA
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc4src1 = strPath
           End Select
         Case Else
@@ -365,28 +365,28 @@ ERR_Update_Disp_Top:
 
     With Form_Top
       Select Case destIndex
-        Case 0
+        Case DEST_INDEX_0
           ' The property button stays enabled after a clear, as it does when a file is set.
           .Btn_Property1.Enabled = True
           .Txt_FileName1.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName1, fileName)
           'ini情報は省略
-        Case 1
+        Case DEST_INDEX_1
           .Btn_Property2.Enabled = True
           .Txt_FileName2.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName2, fileName)
           'ini情報は省略
-        Case 2
+        Case DEST_INDEX_2
           .Btn_Property3.Enabled = True
           .Txt_FileName3.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName3, fileName)
           'ini情報は省略
-        Case 3
+        Case DEST_INDEX_3
           .Btn_Property4.Enabled = True
           .Txt_FileName4.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName4, fileName)
           'ini情報は省略
-        Case 4
+        Case DEST_INDEX_4
           .Btn_Property5.Enabled = True
           .Txt_FileName5.Text = fileName
           .ToolTip1.SetToolTip(.Txt_FileName5, fileName)
@@ -397,45 +397,45 @@ ERR_Update_Disp_Top:
       '-- true情報更新
       Select Case top_location
         ' Same slot counts per location as in Update_Disp_Top; keep the two tables in step.
-        Case 1
+        Case E_LOCATION.JAPAN
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc1src1 = fileName
-            Case 1
+            Case DEST_INDEX_1
               IniFileData.loc1src2 = fileName
-            Case 2
+            Case DEST_INDEX_2
               IniFileData.loc1src3 = fileName
-            Case 3
+            Case DEST_INDEX_3
               IniFileData.loc1src4 = fileName
-            Case 4
+            Case DEST_INDEX_4
               IniFileData.loc1src5 = fileName
             Case Else
           End Select
-        Case 2
+        Case E_LOCATION.USA
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc2src1 = fileName
-            Case 1
+            Case DEST_INDEX_1
               IniFileData.loc2src2 = fileName
-            Case 2
+            Case DEST_INDEX_2
               IniFileData.loc2src3 = fileName
             Case Else
           End Select
-        Case 3
+        Case E_LOCATION.EUROPE
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc3src1 = fileName
-            Case 1
+            Case DEST_INDEX_1
               IniFileData.loc3src2 = fileName
-            Case 2
+            Case DEST_INDEX_2
               IniFileData.loc3src3 = fileName
-            Case 3
+            Case DEST_INDEX_3
               IniFileData.loc3src4 = fileName
             Case Else
           End Select
-        Case 4
+        Case E_LOCATION.CHINA
           Select Case destIndex
-            Case 0
+            Case DEST_INDEX_0
               IniFileData.loc4src1 = fileName
           End Select
         Case Else
