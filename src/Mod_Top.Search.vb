@@ -149,7 +149,7 @@ Partial Module Mod_Top
 
                 ' The USB phase spans progress 0 to 20 (SEARCH_USB_MAX_VAL). Example: with 4
                 ' ports, finishing the second port sets CInt(2 * 5) = 10.
-                Mod_ProgressBar.ControlProgressValue(CInt((intLoop + 1) * (20 / retGetComPort)))
+                Mod_ProgressBar.ControlProgressValue(CInt((intLoop + 1) * (SEARCH_USB_MAX_VAL / retGetComPort)))
 
             Next
 
@@ -192,13 +192,13 @@ Partial Module Mod_Top
                 NicIndex = intLoop
                 ' ■自動検知
                 ' ::検知モードに入る
-                For intLoop1 = 0 To 4
+                For intLoop1 = 0 To DETECT_DEVICE_NUM - 1
 
                     comRet = Mod_CommandEthernet.CmdUdpDetectDevice(tBroadCastIp(intLoop), 1, Mod_CommandEthernet.RcvData_Ether)
 
                     ' The Ethernet phase spans 20 to 100 over five requests per NIC. Example: with
                     ' 2 NICs, after the fifth request (intComCnt 4) the bar is 5/10*80+20 = 60.
-                    Mod_ProgressBar.ControlProgressValue(CInt((intComCnt + 1) / (5 * intNicNum) * 80 + 20))
+                    Mod_ProgressBar.ControlProgressValue(CInt((intComCnt + 1) / (DETECT_DEVICE_NUM * intNicNum) * SEARCH_ETHER_MAX_VAL + SEARCH_USB_MAX_VAL))
                     intComCnt = intComCnt + 1
 
                 Next
@@ -228,7 +228,7 @@ Partial Module Mod_Top
                 ' breakRet becomes True only after a successful connect, so only an established
                 ' connection is disconnected.
                 If Mod_CommandEthernet.CmdUdpConnectionRequest(tNic(MaxNumIndex).tmpIp(intLoop), 1, Mod_CommandEthernet.RcvData_Ether) Then
-                    If Mod_Ethernet.ConnectTarget(tNic(MaxNumIndex).tmpIp(intLoop), 51000) Then
+                    If Mod_Ethernet.ConnectTarget(tNic(MaxNumIndex).tmpIp(intLoop), TCP_APL_DEST_PORT) Then
                         breakRet = True
                         ' 宛先の設定
                         If Mod_CommandEthernet.CmdDestinationCode(0, byDest) Then
@@ -619,7 +619,7 @@ ErrorHandler:
         ' location or string gives NONE, which SoftJob never picks as a minimum.
         Select Case IniFileData.location
 
-            Case 1
+            Case E_LOCATION.JAPAN
                 Select Case strDest
 
                     Case "WL"
@@ -640,7 +640,7 @@ ErrorHandler:
 
                 End Select
 
-            Case 2
+            Case E_LOCATION.USA
 
                 Select Case strDest
 
@@ -653,7 +653,7 @@ ErrorHandler:
 
                 End Select
 
-            Case 3
+            Case E_LOCATION.EUROPE
 
                 Select Case strDest
 
@@ -668,7 +668,7 @@ ErrorHandler:
 
                 End Select
 
-            Case 4
+            Case E_LOCATION.CHINA
 
                 Select Case strDest
 
@@ -701,7 +701,7 @@ ErrorHandler:
         ' Only codes listed for the configured location pass. Any other location returns False.
         Select Case (IniFileData.location)
 
-            Case 1
+            Case E_LOCATION.JAPAN
                 Select Case destCode
                     Case 3, 6, 101, 105, 110, 114, 115, 116
 
@@ -711,7 +711,7 @@ ErrorHandler:
                         retBool = False
                 End Select
 
-            Case 2
+            Case E_LOCATION.USA
                 Select Case destCode
                     Case E_DIR_MODULE.WL_SIMU, _
                          E_DIR_MODULE.WM_SIMU, _
@@ -722,7 +722,7 @@ ErrorHandler:
                         retBool = False
                 End Select
 
-            Case 3
+            Case E_LOCATION.EUROPE
 
                 Select Case destCode
                     Case E_DIR_MODULE.WL_CE, _
@@ -735,7 +735,7 @@ ErrorHandler:
                         retBool = False
                 End Select
 
-            Case 4
+            Case E_LOCATION.CHINA
                 Select Case destCode
                     Case E_DIR_MODULE.WL_CHASER
                         retBool = True
