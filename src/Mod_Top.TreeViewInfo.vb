@@ -150,7 +150,7 @@ Partial Module Mod_Top
 
         Select Case IniFileData.location
 
-            Case 1
+            Case E_LOCATION.JAPAN
                 ' A combined index passed here matches no case, so nothing is updated.
                 Select Case eTrVIndex
                     Case E_SIMUKE_INDEX.WL
@@ -171,13 +171,13 @@ Partial Module Mod_Top
                         Update_TreeViewFont(pObj, E_SIMUKE_INDEX.WH_B_J1_2G)    'アイテムが親の時
                 End Select
 
-            Case 2
+            Case E_LOCATION.USA
                 Update_TreeViewFont(pObj, eTrVIndex)
 
-            Case 3
+            Case E_LOCATION.EUROPE
                 Update_TreeViewFont(pObj, eTrVIndex)
 
-            Case 4
+            Case E_LOCATION.CHINA
                 Update_TreeViewFont(pObj, eTrVIndex)
 
         End Select
@@ -229,7 +229,7 @@ Partial Module Mod_Top
         With IniFileData
             LDIndex = .location - 1
             Select Case .location
-                Case 1, 2, 3, 4
+                Case E_LOCATION.JAPAN, E_LOCATION.USA, E_LOCATION.EUROPE, E_LOCATION.CHINA
                     _com_num = LDNum_TreeView_Table(LDIndex)
                     ' Sized to hold count entries; a count of 5 gives indexes 0 to 4. For a
                     ' location outside 1 to 4 the array keeps its previous size, or stays
@@ -462,7 +462,7 @@ Partial Module Mod_Top
 
         Select Case IniFileData.location
 
-            Case 1
+            Case E_LOCATION.JAPAN
 
                 Select Case strDest
                     Case "WL"
@@ -493,7 +493,7 @@ Partial Module Mod_Top
                         eChPlanKindIndexBuf = E_CH_PLAN_KIND_INDEX.WH_JB_J1_2G_V3
                 End Select
 
-            Case 2
+            Case E_LOCATION.USA
 
                 Select Case strDest
 
@@ -532,7 +532,7 @@ Partial Module Mod_Top
 
                 End Select
 
-            Case 3
+            Case E_LOCATION.EUROPE
 
                 Select Case strDest
                     Case "CE3338"   '標準　現ZX4248
@@ -571,7 +571,7 @@ Partial Module Mod_Top
                         eChPlanKindIndexBuf = E_CH_PLAN_KIND_INDEX.JAB_V2
                 End Select
 
-            Case 4
+            Case E_LOCATION.CHINA
 
                 Select Case strDest
                     Case "CN2935"
