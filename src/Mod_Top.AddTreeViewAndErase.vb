@@ -406,7 +406,7 @@ Partial Module Mod_Top
 
                         'リソース種からeepromタイプを定める
                         eepType = getEepType(recType)
-                        If eepType <> 0 Then 'EepromのTypeは0が存在しない
+                        If eepType <> EEPROM_SIZE_NONE Then 'EepromのTypeは0が存在しない
 
                             '文字列をeeprom_template型へ読み込み
                             Conv_Str2EEPROM_Data(eepType, EepromData_Erase, strRead) '所定場所にデータを格納する
@@ -500,7 +500,7 @@ Partial Module Mod_Top
 
                         'リソース種からeepromタイプを定める
                         eepType = getEepType(recType)
-                        If eepType <> 0 Then 'EepromのTypeは0が存在しない
+                        If eepType <> EEPROM_SIZE_NONE Then 'EepromのTypeは0が存在しない
 
                             '文字列をeeprom_template型へ読み込み
                             Conv_Str2EEPROM_Data(eepType, EepromData_Erase, strRead)
@@ -508,13 +508,13 @@ Partial Module Mod_Top
                             ' Each listed Ethernet model is reached on its own port number.
                             Select Case tMyInfo.tComEther(now_Number_Ether).modelTypeIndex
                                 Case E_MODEL_TYPE_INDEX.DWR_R01D
-                                    ether_port = 50000
+                                    ether_port = TCP_BOOT_R01D_DEST_PORT
                                 Case E_MODEL_TYPE_INDEX.DWR_R02D
-                                    ether_port = 50001
+                                    ether_port = TCP_BOOT_R02D_DEST_PORT
                                 Case E_MODEL_TYPE_INDEX.DWR_R02DN
-                                    ether_port = 50002
+                                    ether_port = TCP_BOOT_R02DN_DEST_PORT
                                 Case E_MODEL_TYPE_INDEX.DWR_P01DN_ETHER
-                                    ether_port = 50003
+                                    ether_port = TCP_BOOT_P01DN_DEST_PORT
                             End Select
 
                             ' 機種情報を基に仕向け先をリコンファームする
@@ -621,7 +621,7 @@ ErrorHandler:
         On Error GoTo ErrorHandler
 
         ' 0 means no match. getEepType turns it into 0, and Erase_Job then skips the device.
-        Dim rType As Byte = 0
+        Dim rType As Byte = TYPE_NONE
 
         ' The first three model groups use values 5 to 14, the larger group 129 to 142, and the
         ' last model 143 and 144. Each value must fall in a range that getEepType maps.
@@ -634,49 +634,49 @@ ErrorHandler:
                 ' 0.
                 Select Case strDest
                     Case "JB"
-                        rType = 5
+                        rType = TYPE_JB_V1
                     Case "U3040"
-                        rType = 9
+                        rType = TYPE_U3040_V1
                     Case "U4250"
-                        rType = 10
+                        rType = TYPE_U4250_V1
                     Case "CE6267"
-                        rType = 14
+                        rType = TYPE_CE6267_V1
                 End Select
 
             Case E_MODEL_TYPE_INDEX.DWR_S01D
                 Select Case strDest
                     Case "JB"
-                        rType = 5
+                        rType = TYPE_JB_V1
                     Case "U1424"
-                        rType = 8
+                        rType = TYPE_U1424_V1
                     Case "U3040"
-                        rType = 9
+                        rType = TYPE_U3040_V1
                     Case "U4250"
-                        rType = 10
+                        rType = TYPE_U4250_V1
                     Case "CE6267"
-                        rType = 14
+                        rType = TYPE_CE6267_V1
                 End Select
 
             Case E_MODEL_TYPE_INDEX.DWR_S02D
                 Select Case strDest
                     Case "J34B"
-                        rType = 6
+                        rType = TYPE_J34B_V1
                     Case "JB"
-                        rType = 5
+                        rType = TYPE_JB_V1
                     Case "U1424"
-                        rType = 8
+                        rType = TYPE_U1424_V1
                     Case "U3040"
-                        rType = 9
+                        rType = TYPE_U3040_V1
                     Case "U4250"
-                        rType = 10
+                        rType = TYPE_U4250_V1
                     Case "CE3338"
-                        rType = 11
+                        rType = TYPE_CE3338_V1
                     Case "CE4248"
-                        rType = 12
+                        rType = TYPE_CE4248_V1
                     Case "CE5157"
-                        rType = 13
+                        rType = TYPE_CE5157_V1
                     Case "CE6267"
-                        rType = 14
+                        rType = TYPE_CE6267_V1
                 End Select
 
             ' The same destination maps to a different value here than above. For example, "JB"
@@ -696,33 +696,33 @@ ErrorHandler:
 
                 Select Case strDest
                     Case "WL"
-                        rType = 129
+                        rType = TYPE_WL_V2
                     Case "WM"
-                        rType = 130
+                        rType = TYPE_WM_V2
                     Case "WH"
-                        rType = 131
+                        rType = TYPE_WH_V2
                     Case "JAB"
-                        rType = 132
+                        rType = TYPE_JAB_V2
                     Case "1.2G"
-                        rType = 134
+                        rType = TYPE_1_2G_V2
                     Case "JB"
-                        rType = 133
+                        rType = TYPE_JB_V2
                     Case "U1424"
-                        rType = 135
+                        rType = TYPE_U1424_V2
                     Case "U3040"
-                        rType = 136
+                        rType = TYPE_U3040_V2
                     Case "U4250"
-                        rType = 137
+                        rType = TYPE_U4250_V2
                     Case "CE3338"
-                        rType = 138
+                        rType = TYPE_CE3338_V2
                     Case "CE4248"
-                        rType = 139
+                        rType = TYPE_CE4248_V2
                     Case "CE5157"
-                        rType = 140
+                        rType = TYPE_CE5157_V2
                     Case "CE6267"
-                        rType = 141
+                        rType = TYPE_CE6267_V2
                     Case "CN2935"
-                        rType = 142
+                        rType = TYPE_CN2935_V2
                 End Select
 
             Case E_MODEL_TYPE_INDEX.DWR_R02DN
@@ -730,9 +730,9 @@ ErrorHandler:
                     ' This model takes only combined destination strings. A single band such as
                     ' "WL" gives 0 for it.
                     Case "WL/WM/WH"
-                        rType = 143
+                        rType = TYPE_WL_WM_WH_V3
                     Case "WH/B/1.2G"
-                        rType = 144
+                        rType = TYPE_WH_JB_1_2G_V3
                 End Select
 
         End Select
@@ -740,7 +740,7 @@ ErrorHandler:
         Return rType
 
 ErrorHandler:
-        Return 0
+        Return TYPE_NONE
     End Function
 
     ''' <summary>
@@ -753,24 +753,24 @@ ErrorHandler:
         ' Any error returns 0, which Erase_Job treats as a device to skip.
         On Error GoTo ErrorHandler
 
-        Dim ret As Byte = 0
+        Dim ret As Byte = EEPROM_SIZE_NONE
 
         Select Case rsrcType
             Case 1 To 3, 5 To 15
-                ret = 1
+                ret = EEPROM_SIZE_V1
 
             Case 129 To 142
-                ret = 2
+                ret = EEPROM_SIZE_V2
 
             Case 143 To 144
-                ret = 3
+                ret = EEPROM_SIZE_V3
 
         End Select
 
         Return ret
 
 ErrorHandler:
-        Return 0
+        Return EEPROM_SIZE_NONE
     End Function
 
 End Module
