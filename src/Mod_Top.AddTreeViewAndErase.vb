@@ -336,7 +336,7 @@ Partial Module Mod_Top
         ' Erase_Job is declared without As, so with Option Strict Off it returns an Object holding
         ' this Boolean. flg is cleared by any device that records a failure and is never set back.
         Dim flg As Boolean = True
-        Dim nocon As Boolean = False
+        Dim isConnected As Boolean = False
         Dim recType As Byte
         Dim eepType As Byte
         Dim strRead As String = ""
@@ -482,7 +482,7 @@ Partial Module Mod_Top
 
                     ' Cleared on each pass so a connection made for the previous device does not
                     ' trigger a disconnect here.
-                    nocon = False ' 念のため初期化
+                    isConnected = False ' 念のため初期化
 
                     '現在までの処理番号をカウントアップする
                     tProgress.currentNum = now_Number_Ether + totalNumOfUSB
@@ -524,10 +524,10 @@ Partial Module Mod_Top
                                 ' connection is opened.
                                 Case E_DEST_CHECK.OK ' 処理続行
 
-                                    ' A failed connection is reported as ERR_WRITE_EEPROM. nocon
+                                    ' A failed connection is reported as ERR_WRITE_EEPROM. isConnected
                                     ' stays False, so no disconnect is attempted.
                                     If ConnectTarget(tMyInfo.tComEther(now_Number_Ether).ipAdr, ether_port) Then  'ポートオープン成功
-                                        nocon = True
+                                        isConnected = True
                                         ' Steps run in order: connect, boot entry, channel plan
                                         ' write, reboot. Each runs only if the one before
                                         ' succeeded; a failed write is recorded as
@@ -592,7 +592,7 @@ Partial Module Mod_Top
                     End If
 
                     ' Disconnects only when ConnectTarget succeeded for this device.
-                    If nocon Then DisconnectTarget() 'とりあえず切断
+                    If isConnected Then DisconnectTarget() 'とりあえず切断
 
                 Next
 
