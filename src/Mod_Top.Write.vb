@@ -80,7 +80,7 @@ Partial Module Mod_Top
         For i = 0 To UBound(customSetting_Made_Usb)
             If customSetting_Made_Usb(i) = True Then
                 Select Case IniFileData.location
-                    Case 1
+                    Case E_LOCATION.JAPAN
                         Select Case i
                             ' At location 1 these two kinds use the 72 MHz N-band block builder.
                             ' Every other kind and location uses make_EEPROM_Data_New. A failed
@@ -111,7 +111,7 @@ Partial Module Mod_Top
             ' the same length.
             If customSetting_Made_Usb(i) = False And customSetting_Made_Ether(i) = True Then
                 Select Case IniFileData.location
-                    Case 1
+                    Case E_LOCATION.JAPAN
                         Select Case i
                             Case E_CH_PLAN_KIND_INDEX.WL_WM_WH_V3, E_CH_PLAN_KIND_INDEX.WH_JB_J1_2G_V3
                                 If make_EEPROM_Data_New_72MHz_NBandBlock(CType(i, E_CH_PLAN_KIND_INDEX)) <> True Then
@@ -250,13 +250,13 @@ Partial Module Mod_Top
                 ' Each listed Ethernet model is reached on its own port number, 50000 to 50003.
                 Select Case tMyInfo.tComEther(writeIndex_ether(i)).modelTypeIndex
                     Case E_MODEL_TYPE_INDEX.DWR_R01D
-                        portnumber = 50000
+                        portnumber = TCP_BOOT_R01D_DEST_PORT
                     Case E_MODEL_TYPE_INDEX.DWR_R02D
-                        portnumber = 50001
+                        portnumber = TCP_BOOT_R02D_DEST_PORT
                     Case E_MODEL_TYPE_INDEX.DWR_R02DN
-                        portnumber = 50002
+                        portnumber = TCP_BOOT_R02DN_DEST_PORT
                     Case E_MODEL_TYPE_INDEX.DWR_P01DN_ETHER
-                        portnumber = 50003
+                        portnumber = TCP_BOOT_P01DN_DEST_PORT
                 End Select
 
                 'Check the Target model
@@ -386,7 +386,7 @@ ErrTrap:
 
         '---- Chage Point - After 2018-12-12 ----
         Select Case localNum
-            Case 1
+            Case E_LOCATION.JAPAN
                 Select Case eChpIndex
                     Case E_CH_PLAN_KIND_INDEX.WL_WM_WH_V3
                         eSimukeInd(0) = E_SIMUKE_INDEX.WL
@@ -502,7 +502,7 @@ ErrTrap:
                     groupNum = GetAbleToWriteCustomGroupNum(eChpIndex)
 
                     For custom_ch_ind = 0 To groupNum - 1
-                        If tMyInfo.tDest(CInt(eSimukeIndex)).tUpdate.tCS_GPCH(custom_ch_ind).gpEnabled = 1 Then
+                        If tMyInfo.tDest(CInt(eSimukeIndex)).tUpdate.tCS_GPCH(custom_ch_ind).gpEnabled = E_TF_FLAG._TRUE Then
                             isWriteChanpalPlanAbleNG = False
                             Exit For
                         Else
@@ -522,7 +522,7 @@ ErrTrap:
             Case E_MODEL_TYPE_INDEX.DWR_R02DN
 
                 Select Case localNum
-                    Case 1
+                    Case E_LOCATION.JAPAN
                         Select Case eChpIndex
                             Case E_CH_PLAN_KIND_INDEX.WL_WM_WH_V3
                                 '二局目
@@ -597,7 +597,7 @@ ErrTrap:
                             Exit For
                         Else
                             'カスタムグループNUM取得
-                            groupNum = 12
+                            groupNum = CUSTOM_GP_NUM
 
                             'CustomGroup Loop-Count 
                             isWriteChanpalPlanAbleOK = False
@@ -606,7 +606,7 @@ ErrTrap:
                             For loop2 = 0 To groupNum - 1
                                 ' This path scans all 12 groups rather than
                                 ' GetAbleToWriteCustomGroupNum.
-                                If tMyInfo.tDest(CInt(eSimukeInd(loop1))).tUpdate.tCS_GPCH(loop2).gpEnabled = 1 Then
+                                If tMyInfo.tDest(CInt(eSimukeInd(loop1))).tUpdate.tCS_GPCH(loop2).gpEnabled = E_TF_FLAG._TRUE Then
                                     isWriteChanpalPlanAbleOK = True
                                     Exit For
                                 Else
@@ -645,7 +645,7 @@ ErrTrap:
             Case Else
                 '---- Chage Point - After 2018-12-12 ----
                 Select Case localNum
-                    Case 1
+                    Case E_LOCATION.JAPAN
                         Select Case eChpIndex
                             Case E_CH_PLAN_KIND_INDEX.JB_V1, E_CH_PLAN_KIND_INDEX.JB_V2
                                 locVal = E_MAKE_BAND.JB
@@ -698,7 +698,7 @@ ErrTrap:
                 Else
                     groupNum = GetAbleToWriteCustomGroupNum(eChpIndex)
                     For custom_ch_ind = 0 To groupNum - 1
-                        If tMyInfo.tDest(CInt(eSimukeIndex)).tUpdate.tCS_GPCH(custom_ch_ind).gpEnabled = 1 Then
+                        If tMyInfo.tDest(CInt(eSimukeIndex)).tUpdate.tCS_GPCH(custom_ch_ind).gpEnabled = E_TF_FLAG._TRUE Then
                             isWriteChanpalPlanAbleNG = False
                             Exit For
                         Else
