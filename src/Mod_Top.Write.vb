@@ -363,7 +363,7 @@ ErrTrap:
         Dim eSimukeInd(2) As E_SIMUKE_INDEX
         Dim customTypeSimuke(2) As Byte
         Dim tvChannelNum(2) As Byte
-        Dim bUsed(2) As Boolean
+        Dim bUnused(2) As Boolean
 
         Dim writeChKindBase(2) As E_CH_PLAN_KIND_INDEX
         Dim locVal As E_MAKE_BAND
@@ -541,7 +541,7 @@ ErrTrap:
                 ' False, but the overall result is already True.
                 For loop1 = 0 To 2
                     isWriteChanpalPlanAbleOK = False
-                    bUsed(loop1) = False
+                    bUnused(loop1) = False
                     'NG条件がヒットしたら、LOOP終了
                     '未使用
                     '使用(1)
@@ -557,7 +557,7 @@ ErrTrap:
                             If tMyInfo.tDest(CInt(eSimukeInd(loop1))).tUpdate.tCS_TVBand(4).useFlag = 1 Then
                                 isWriteChanpalPlanAbleOK = True
                             Else
-                                bUsed(loop1) = True
+                                bUnused(loop1) = True
                             End If
                         End If
                     Else
@@ -575,19 +575,19 @@ ErrTrap:
                                 isWriteChanpalPlanAbleOK = True
                                 Exit For
                             Else
-                                bUsed(loop1) = True
+                                bUnused(loop1) = True
                             End If
                         Next loop2
                     End If
 
                     'NG条件にhitした場合、以降のチェックはSKIP
                     If isWriteChanpalPlanAbleOK = True Then
-                        ' A pass clears bUsed. bUsed therefore ends True only when the destination
+                        ' A pass clears bUnused. bUnused therefore ends True only when the destination
                         ' has a custom name and none of the checked entries is in use.
-                        bUsed(loop1) = False
+                        bUnused(loop1) = False
                     End If
 
-                    If bUsed(loop1) = True Then
+                    If bUnused(loop1) = True Then
                         isAbleToChanpalPlan(loop1) = False
                     Else
                         'カスタムタイプ(0)
