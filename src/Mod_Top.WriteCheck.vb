@@ -97,7 +97,7 @@ Partial Module Mod_Top
             ' At location 1 the JB plans check TV band entry 4 only, and J34B_V1 checks entries 2
             ' to 4. Every other case checks the whole table.
             Select Case location
-                Case 1
+                Case E_LOCATION.JAPAN
                     Select Case eChpIndex
                         Case E_CH_PLAN_KIND_INDEX.JB_V1, E_CH_PLAN_KIND_INDEX.JB_V2
                             TVBandStart = 4
@@ -142,7 +142,7 @@ Partial Module Mod_Top
         ' Groups with gpEnabled 0 keep no frequencies and are skipped by every check, so a
         ' disabled group never blocks writing.
         For i = CGStart To CGEnd
-            If tMyInfo.tDest(eSimukeIndex).tUpdate.tCS_GPCH(i).gpEnabled = 0 Then
+            If tMyInfo.tDest(eSimukeIndex).tUpdate.tCS_GPCH(i).gpEnabled = E_TF_FLAG._FALSE Then
                 tCheckCG(i).useFlg = False
             Else
                 tCheckCG(i).useFlg = True
@@ -157,7 +157,7 @@ Partial Module Mod_Top
         Next
         '判定
         Select Case location
-            Case 1
+            Case E_LOCATION.JAPAN
                 Select Case eSimukeIndex
                     Case E_SIMUKE_INDEX.WL, E_SIMUKE_INDEX.WM, E_SIMUKE_INDEX.WH, E_SIMUKE_INDEX.J1_2G
                         For TVStart = TVBandStart To TVBandEnd
@@ -193,7 +193,7 @@ Partial Module Mod_Top
                             End If
                         Next
                 End Select
-            Case 2 'US
+            Case E_LOCATION.USA 'US
                 For TVStart = TVBandStart To TVBandEnd
                     If tCheckTVBand(TVStart).tvUseFlg = True Then
                         bRet = Check_GreaterOrEqual_LessOrEqual(TVStart, CGStart, CGEnd, tCheckTVBand, tCheckCG)
@@ -202,7 +202,7 @@ Partial Module Mod_Top
                         End If
                     End If
                 Next
-            Case 3, 4
+            Case E_LOCATION.EUROPE, E_LOCATION.CHINA
                 For TVStart = TVBandStart To TVBandEnd
                     If tCheckTVBand(TVStart).tvUseFlg = True Then
                         If tCheckTVBand(TVStart).guard_L = 0 Then '左側全部使う
@@ -319,7 +319,7 @@ ErrorHandler:
         abledNum = GetAbleToWriteCustomGroupNum(eChpIndex)
         ' True only when exactly 12 groups are writable. Any other count, including 0, gives
         ' False.
-        If abledNum = 12 Then
+        If abledNum = CUSTOM_GP_NUM Then
             bRet = True
         Else
             bRet = False
@@ -373,7 +373,7 @@ ErrorHandler:
 
             '取得したstrDestからWRkind・indexを求める
             Select Case IniFileData.location
-                Case 1
+                Case E_LOCATION.JAPAN
                     Select Case strDest
                         Case "WL"
                             pWRKind(E_CH_PLAN_KIND_INDEX.WL_V2) = True
@@ -422,7 +422,7 @@ ErrorHandler:
                     End Select
 
 
-                Case 2 'US
+                Case E_LOCATION.USA 'US
                     Select Case strDest
                         Case "U1424"
                             ' The same code maps to a different plan by model. Here DWT_B01,
@@ -485,7 +485,7 @@ ErrorHandler:
                             pWRKind(E_CH_PLAN_KIND_INDEX.JB_V2) = True
                             pWRIndex(i) = E_CH_PLAN_KIND_INDEX.JB_V2
                     End Select
-                Case 3
+                Case E_LOCATION.EUROPE
 
                     Select Case strDest
                         Case "CE3338" 'F変更1410
@@ -559,7 +559,7 @@ ErrorHandler:
                             pWRIndex(i) = E_CH_PLAN_KIND_INDEX.JAB_V2
 
                     End Select
-                Case 4
+                Case E_LOCATION.CHINA
                     Select Case strDest
                         Case "CN2935"
                             pWRKind(E_CH_PLAN_KIND_INDEX.JB_V1) = True
