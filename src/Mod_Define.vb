@@ -403,15 +403,15 @@ Module Mod_Define
     ''' All of these state fields start at 0, which is the NONE or INIT value in each of the
     ''' constant groups above.
     ''' </summary>
-    Public ProgressEvent As Integer = 0
+    Public ProgressEvent As Integer = EVT_PROGRESS_NONE
     Public RegionSettingEvent As Integer = 0
     Public RegionSettingSubEvent As Integer = 0
-    Public CustomSettingEvent As Integer = 0
+    Public CustomSettingEvent As Integer = EVT_CUSTOM_SETTING_NONE
     Public CustomSettingManyBandBlockEvent As Integer = 0
     Public ResultEvent As Integer = 0
-    Public PreConfirmEvent As Integer = 0
-    Public SettingCustomGP_DispState As Integer = 0
-    Public CustomGP_DispState As Integer = 0
+    Public PreConfirmEvent As Integer = EVT_PRECONFIRM_NONE
+    Public SettingCustomGP_DispState As Integer = STS_DISP_CG_INIT
+    Public CustomGP_DispState As Integer = STS_DISP_CG_SETTING_INIT
     Public CustomGPManyBandBlock_DispState As Integer = 0
     ''' <summary>
     ''' The upper bound is 300, so the buffer holds 301 bytes (0 to 300).
