@@ -92,7 +92,7 @@ Partial Module Mod_Top
                 For i = 0 To bandNum - 1
                     ' Turns a little-endian address into a page index. For example, bytes
                     ' &H40,&H06 give &H0640, and (&H0640-&H600)\&H20 gives page 2.
-                    AdrTable(i) = ((eep_data(0).data(2 + i * 2) * &H100 + eep_data(0).data(1 + i * 2)) - &H600) \ &H20
+                    AdrTable(i) = ((eep_data(0).data(2 + i * 2) * &H100 + eep_data(0).data(1 + i * 2)) - EEP_CNT_PAGE_NUM_1536) \ EEPROM_PAGE_SIZE
                 Next
             Case E_CH_PLAN_KIND_INDEX.WH_JB_J1_2G_V3
                 bandNum = eep_data(0).data(0)
@@ -106,7 +106,7 @@ Partial Module Mod_Top
                 simukeIndex(2) = E_SIMUKE_INDEX.J1_2G
 
                 For i = 0 To bandNum - 1
-                    AdrTable(i) = ((eep_data(0).data(2 + i * 2) * &H100 + eep_data(0).data(1 + i * 2)) - &H600) \ &H20
+                    AdrTable(i) = ((eep_data(0).data(2 + i * 2) * &H100 + eep_data(0).data(1 + i * 2)) - EEP_CNT_PAGE_NUM_1536) \ EEPROM_PAGE_SIZE
                 Next
             Case Else
                 GoTo ErrorHandler
@@ -156,7 +156,7 @@ Partial Module Mod_Top
             Next
             For i = 0 To bandNum - 1
                 topPage = GetEepRomTopPage(oldTopPageAdr(i).bandAdr, eep_data)
-                If topPage = &HFFFF Then
+                If topPage = E_TF_FLAG._INVALID Then
                     GoTo ErrorHandler
                 Else
                     ' Top frequency is little-endian at bytes &HB-&HC, and the group count is at
@@ -212,12 +212,12 @@ Partial Module Mod_Top
             If makeBandMode = E_MAKE_BAND.JB Then
 
                 '対象となるリソース内の番組先頭アドレスを取得(JBのみこの方式)
-                For i = 0 To 11
+                For i = 0 To CUSTOM_GP_NUM - 1
                     k = 0
                     datIdx = CByte(UBound(stGroupAdr(k).tGp))
-                    ' In JB mode only groups with band code 3 are added, and all of them go into
+                    ' In JB mode only groups with band code CH_PLAN_JB are added, and all of them go into
                     ' band 0.
-                    If tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).bandCode = 3 Then  '8CH以外
+                    If tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).bandCode = CH_PLAN_JB Then  '8CH以外
                         gpUse = CByte(getCustomGpEnabledChNum(cj, i))
 
                         If gpUse <> 0 Then
@@ -251,7 +251,7 @@ Partial Module Mod_Top
 
             Else
                 '対象となるリソース内の番組先頭アドレスを取得(非JBのみこの方式)
-                For i = 0 To 11
+                For i = 0 To CUSTOM_GP_NUM - 1
                     k = GetBandIndexFromBandCode(tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).bandCode, CByte(cj))
                     datIdx = CByte(UBound(stGroupAdr(k).tGp))
                     gpUse = CByte(getCustomGpEnabledChNum(cj, i))
@@ -394,8 +394,8 @@ Partial Module Mod_Top
                 Next
 
                 If makeBandMode = E_MAKE_BAND.JB Then
-                    For i = 0 To 11
-                        If (tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).bandCode = 3) Then
+                    For i = 0 To CUSTOM_GP_NUM - 1
+                        If (tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).bandCode = CH_PLAN_JB) Then
                             ' Groups 0-7 set bits in adrBuf(0) and groups 8-11 in adrBuf(1). The
                             ' buffer is written in reverse, so adrBuf(0) ends up at &HD.
                             adrBuf(i \ 8) += tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).gpEnabled * Bit8Value(i Mod 8)
@@ -406,7 +406,7 @@ Partial Module Mod_Top
                     tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HC) = adrBuf(1)
                     tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HD) = adrBuf(0)
                 Else
-                    For i = 0 To 11
+                    For i = 0 To CUSTOM_GP_NUM - 1
                         adrBuf(i \ 8) += tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).gpEnabled * Bit16Value(i Mod 8)
                     Next
 
@@ -417,10 +417,10 @@ Partial Module Mod_Top
                 End If
 
                 ' Finds the band i and slot x holding custom group j. The writes below rely on i
-                ' and x keeping their values after Exit For. Page +5 byte j gets the band code (3
+                ' and x keeping their values after Exit For. Page +5 byte j gets the band code (CH_PLAN_JB
                 ' in JB mode). Page +6 gets the little-endian group address. An unused group gets
                 ' 0 and &HFFFF.
-                For j = 0 To 11
+                For j = 0 To CUSTOM_GP_NUM - 1
                     useFlag = False
                     For i = 0 To bandNum - 1
                         If stGroupAdr(i).gpNum <> 0 Then
@@ -438,7 +438,7 @@ Partial Module Mod_Top
                     Next
                     If makeBandMode = E_MAKE_BAND.JB Then
                         If useFlag = True Then
-                            tAryEepRom(eIndex).tEepRom(readlen + 5).data(j) = 3
+                            tAryEepRom(eIndex).tEepRom(readlen + 5).data(j) = CH_PLAN_JB
                             If j < 16 Then
                                 tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
                                 tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
@@ -530,14 +530,14 @@ Partial Module Mod_Top
                 ' appends offsets for the new groups after the old ones.
                 For i = 0 To bandNum - 1
                     topPage = GetEepRomTopPage(stGroupAdr(i).bandAdr, tAryEepRom(eIndex).tEepRom)
-                    If topPage = &HFFFF Then
+                    If topPage = E_TF_FLAG._INVALID Then
                         GoTo ErrorHandler
                     Else
 
                         eepAdr = topPage
                         jAll = topPage
                         topPage = GetEepRomTopPage(oldTopPageAdr(i).bandAdr, eep_data)
-                        If topPage = &HFFFF Then
+                        If topPage = E_TF_FLAG._INVALID Then
                             GoTo ErrorHandler
                         Else
                             cIndex = topPage
@@ -602,7 +602,7 @@ Partial Module Mod_Top
                 Next
 
                 ' 各グループのサイズ・ch数をリセットする
-                For j = 0 To 11
+                For j = 0 To CUSTOM_GP_NUM - 1
                     useFlag = False
                     For i = 0 To bandNum - 1
                         If stGroupAdr(i).gpNum <> 0 Then
@@ -619,7 +619,7 @@ Partial Module Mod_Top
                     Next
                     ' Only groups that were placed and are enabled get their channel data written.
                     If useFlag = True Then
-                        If tMyInfo.tDest(cj).tUpdate.tCS_GPCH(j).gpEnabled = 1 Then
+                        If tMyInfo.tDest(cj).tUpdate.tCS_GPCH(j).gpEnabled = E_TF_FLAG._TRUE Then
                             setCustomGroupData(cj, eIndex, j, stGroupAdr(i).tGp(x), oldTopPageAdr(i).topFreq)
                         End If
                     End If

@@ -22,9 +22,9 @@ Partial Module Mod_Top
         If eepType = 0 Then Return True
 
         Dim makeBandType As E_MAKE_BAND
-        ' Only location 1 selects the JB or J34B layouts; every other location uses the general
+        ' Only location E_LOCATION.JAPAN selects the JB or J34B layouts; every other location uses the general
         ' layout.
-        If iFileLocation = 1 Then
+        If iFileLocation = E_LOCATION.JAPAN Then
             If eIndex = E_CH_PLAN_KIND_INDEX.JB_V1 Or eIndex = E_CH_PLAN_KIND_INDEX.JB_V2 Then
                 makeBandType = E_MAKE_BAND.JB
             ElseIf eIndex = E_CH_PLAN_KIND_INDEX.J34B_V1 Then
@@ -72,8 +72,8 @@ Partial Module Mod_Top
             Dim baseTopPage As Integer = GetEepRomTopPage(tBaseBand(bIndex).bandAdr, oEeprom_Orig_Data)
             Dim pageAdr As UInt16
 
-            ' GetEepRomTopPage returns &HFFFF when no page starts at the address.
-            If baseTopPage = &HFFFF Then GoTo Err_Proc
+            ' GetEepRomTopPage returns E_TF_FLAG._INVALID when no page starts at the address.
+            If baseTopPage = E_TF_FLAG._INVALID Then GoTo Err_Proc
 
             ' Band top page layout: bytes 11–12 hold the little-endian top frequency, byte 13 the
             ' group count, and byte 14 onward one page offset per group.
@@ -133,14 +133,14 @@ Partial Module Mod_Top
         Dim maxNum As Byte
 
         ReDim cPushGpIndex(0)
-        ' JB layout: every custom group with band code 3 goes into band 0, and all others are
+        ' JB layout: every custom group with band code CH_PLAN_JB goes into band 0, and all others are
         ' ignored. cPushGpIndex records each group's tGp slot in push order.
         If makeBandType = E_MAKE_BAND.JB Then
             For iBpIndex = 0 To iGPCHMaxNum - 1
 
                 iBandIndex = 0
                 maxNum = UBound(tPushPlan(iBandIndex).tGp)
-                If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(iBpIndex).bandCode = 3 Then
+                If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(iBpIndex).bandCode = CH_PLAN_JB Then
 
                     iPageSize = getCustomGpEnabledChNum(eSimuke, iBpIndex)
 
@@ -363,7 +363,7 @@ Partial Module Mod_Top
         If makeBandType = E_MAKE_BAND.JB Then
 
             For bpIndex = 0 To iGPCHMaxNum - 1
-                If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = 3 Then
+                If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = CH_PLAN_JB Then
                     cTmpVal(bpIndex \ 8) += tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).gpEnabled * Bit8Value(bpIndex Mod 8)
                 End If
             Next
@@ -376,7 +376,7 @@ Partial Module Mod_Top
         ElseIf makeBandType = E_MAKE_BAND.J34B Then
 
             For bpIndex = 0 To iGPCHMaxNum - 1
-                If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = &H44 Or tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = &H48 Or tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = 3 Then
+                If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = CH_PLAN_J3 Or tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = CH_PLAN_J4 Or tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).bandCode = CH_PLAN_JB Then
                     cTmpVal(bpIndex \ 8) += tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).gpEnabled * Bit8Value(bpIndex Mod 8)
                 End If
             Next
@@ -427,7 +427,7 @@ Partial Module Mod_Top
                     ' Page 5 holds one band code byte per group. Pages 6 and 7 hold 16
                     ' little-endian group addresses each, and unplaced groups get code 0 and
                     ' address &HFFFF.
-                    tAryEepRom(eIndex).tEepRom(5).data(bpIndex) = &H3
+                    tAryEepRom(eIndex).tEepRom(5).data(bpIndex) = CH_PLAN_JB
                     If bpIndex < 16 Then
                         tAryEepRom(eIndex).tEepRom(6).data(2 * bpIndex + 0) = tPushPlan(iBandIndex).tGp(iGpIndex).topAdr Mod 256
                         tAryEepRom(eIndex).tEepRom(6).data(2 * bpIndex + 1) = tPushPlan(iBandIndex).tGp(iGpIndex).topAdr \ 256
@@ -577,12 +577,12 @@ Partial Module Mod_Top
         ' images. Both band addresses must start a page, or the function returns False.
         For iBandIndex = 0 To bandNum - 1
             iPageIndex = GetEepRomTopPage(tPushPlan(iBandIndex).bandAdr, tAryEepRom(eIndex).tEepRom)
-            If iPageIndex = &HFFFF Then GoTo Err_Proc
+            If iPageIndex = E_TF_FLAG._INVALID Then GoTo Err_Proc
             Dim tmpBandTopPage As Integer = iPageIndex
             Dim tmpPageIndex As Integer = iPageIndex
 
             iPageIndex = GetEepRomTopPage(tBaseBand(iBandIndex).bandAdr, oEeprom_Orig_Data)
-            If iPageIndex = &HFFFF Then GoTo Err_Proc
+            If iPageIndex = E_TF_FLAG._INVALID Then GoTo Err_Proc
             Dim tmpBaseBandTopPage As Integer = iPageIndex
             Dim tmpBasePageIndex As Integer = iPageIndex
 
@@ -673,9 +673,9 @@ Partial Module Mod_Top
                 End If
             Next
 
-            ' A group that was placed but has gpEnabled other than 1 keeps its table entry, but no
+            ' A group that was placed but has gpEnabled other than E_TF_FLAG._TRUE keeps its table entry, but no
             ' group data is written for it.
-            If bTopPage AndAlso tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).gpEnabled = &H1 Then
+            If bTopPage AndAlso tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).gpEnabled = E_TF_FLAG._TRUE Then
                 Call setCustomGroupData(eSimuke, eIndex, bpIndex, tPushPlan(iBandIndex).tGp(iGpIndex), tBaseBand(iBandIndex).topFreq)
             End If
 

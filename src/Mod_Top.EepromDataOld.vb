@@ -42,7 +42,7 @@ Partial Module Mod_Top
 
             'ロケーションから作成するチャンネルプラン種類を決定する。
             '東西のカスタム設定項目だけ設定する。北南のカスタムはない
-            If locationKind = 1 Then
+            If locationKind = E_LOCATION.JAPAN Then
                 'JB
                 If (eIndex = E_CH_PLAN_KIND_INDEX.JB_V1) Or (eIndex = E_CH_PLAN_KIND_INDEX.JB_V2) Then
                     makeBand = E_MAKE_BAND.JB
@@ -88,8 +88,8 @@ Partial Module Mod_Top
                 'Bandの先頭アドレスサーチ
                 For j = 0 To CHPLAN_bandNum - 1
                     tTop = GetEepRomTopPage(CHPLAN_bandInfo(j).bandAdr, rom_data)
-                    ' &HFFFF means no page starts at that address.
-                    If tTop = &HFFFF Then
+                    ' E_TF_FLAG._INVALID means no page starts at that address.
+                    If tTop = E_TF_FLAG._INVALID Then
                         '異常データ検出
                         GoTo L1
                     End If
@@ -156,14 +156,14 @@ Partial Module Mod_Top
                 '(J含め全データを横に並べる)
 
                 If makeBand = E_MAKE_BAND.JB Then
-                    ' JB places every group with band code 3 into band 0. Groups with other codes
+                    ' JB places every group with band code CH_PLAN_JB into band 0. Groups with other codes
                     ' are ignored.
-                    For j = 0 To 11
+                    For j = 0 To CUSTOM_GP_NUM - 1
                         'カスタム設定されたGPを全て取得する
                         '最初にJBを配置する
                         bandIndex = 0
                         tOffset = CType(UBound(CUSTOM_bandInfo(bandIndex).tGp), Byte)
-                        If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = 3 Then
+                        If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_JB Then
                             gpEnableChNum = CType(getCustomGpEnabledChNum(simukeIndex, j), Byte)
                             If gpEnableChNum <> 0 Then
                                 '領域の拡張。
@@ -232,7 +232,7 @@ Partial Module Mod_Top
                     Next
                 Else
                     '他の地域の場合Bandの上からgpインデックスが詰められる。
-                    For j = 0 To 11
+                    For j = 0 To CUSTOM_GP_NUM - 1
                         'カスタム設定されたGPを全て取得する
                         '組み合わせからバンドを作成する
                         bandIndex = GetBandIndexFromBandCode(tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode, CType(simukeIndex, Byte))
@@ -390,8 +390,8 @@ Partial Module Mod_Top
                     allData(j) = 0
                 Next
                 If makeBand = E_MAKE_BAND.JB Then
-                    For j = 0 To 11
-                        If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = 3 Then
+                    For j = 0 To CUSTOM_GP_NUM - 1
+                        If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_JB Then
                             ' Group j sets a bit in allData(j \ 8). The bytes are written in
                             ' reverse, so groups 0 to 7 go to byte 13, groups 8 to 11 to byte 12,
                             ' and bytes 10 and 11 stay 0.
@@ -405,8 +405,8 @@ Partial Module Mod_Top
                     tAryEepRom(eIndex).tEepRom(3).data(13) = allData(0)
                 ElseIf makeBand = E_MAKE_BAND.J34B Then
                     For j = 0 To tMyInfo.customGpNumForJ34B - 1
-                        ' J34B counts a group as enabled only when its band code is 68, 72 or 3.
-                        If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = 68 Or tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = 72 Or tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = 3 Then
+                        ' J34B counts a group as enabled only when its band code is CH_PLAN_J3, CH_PLAN_J4 or CH_PLAN_JB.
+                        If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_J3 Or tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_J4 Or tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_JB Then
                             allData(j \ 8) += CType(tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit8Value(j Mod 8), Byte)
                         End If
                     Next
@@ -416,7 +416,7 @@ Partial Module Mod_Top
                     tAryEepRom(eIndex).tEepRom(3).data(12) = allData(1)
                     tAryEepRom(eIndex).tEepRom(3).data(13) = allData(0)
                 Else
-                    For j = 0 To 11
+                    For j = 0 To CUSTOM_GP_NUM - 1
                         ' Unlike JB and J34B, no band code is checked here, so every group's
                         ' gpEnabled is added.
                         allData(j \ 8) += CType(tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit16Value(j Mod 8), UInt16)
@@ -428,7 +428,7 @@ Partial Module Mod_Top
                 End If
 
                 '4.Cust_Vb_V1～J-Band情報をtAryEepromにセットする
-                For j = 0 To 12 - 1
+                For j = 0 To CUSTOM_GP_NUM - 1
                     resFound = False
 
                     'GPIndex(j)がどのbandの何番目のGPかをサーチする
@@ -450,7 +450,7 @@ Partial Module Mod_Top
                     If makeBand = E_MAKE_BAND.JB Then
                         If resFound = True Then
                             'JBバンドは１つ。BandInfoのバンド個数にガイしない
-                            tAryEepRom(eIndex).tEepRom(5).data(j) = 3 '3：JB
+                            tAryEepRom(eIndex).tEepRom(5).data(j) = CH_PLAN_JB '3：JB
                             ' Group j's address is 2 bytes at page 6, or page 7 from j = 16 on.
                             ' Example: j = 5 uses page 6 bytes 10 and 11. With 12 groups only page
                             ' 6 is used.
@@ -596,16 +596,16 @@ Partial Module Mod_Top
                 For j = 0 To CHPLAN_bandNum - 1
                     ' Finds the band's new start page by its shifted address. Bands only move
                     ' within the page addresses copied from rom_data, so a shifted band with no
-                    ' matching page makes this return &HFFFF and the function return False.
+                    ' matching page makes this return E_TF_FLAG._INVALID and the function return False.
                     tTop = GetEepRomTopPage(CUSTOM_bandInfo(j).bandAdr, tAryEepRom(eIndex).tEepRom)
-                    If tTop = &HFFFF Then
+                    If tTop = E_TF_FLAG._INVALID Then
                         '異常データ検出
                         GoTo L1
                     End If
                     pageOffset = tTop
                     l = tTop
                     tTop = GetEepRomTopPage(CHPLAN_bandInfo(j).bandAdr, rom_data)
-                    If tTop = &HFFFF Then
+                    If tTop = E_TF_FLAG._INVALID Then
                         '異常データ検出
                         GoTo L1
                     End If
@@ -694,7 +694,7 @@ Partial Module Mod_Top
                 Next
 
                 'カスタムバンドのgpのEepRomへのwrite
-                For j = 0 To 12 - 1
+                For j = 0 To CUSTOM_GP_NUM - 1
                     resFound = False
 
                     'GPIndex(j)がどのbandの何番目のGPかをサーチする
@@ -713,8 +713,8 @@ Partial Module Mod_Top
                         End If
                     Next
                     ' Group data is written only for groups found in a band and with gpEnabled
-                    ' equal to 1. Disabled groups still keep their reserved pages and addresses.
-                    If (resFound = True) AndAlso (tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled = 1) Then
+                    ' equal to E_TF_FLAG._TRUE. Disabled groups still keep their reserved pages and addresses.
+                    If (resFound = True) AndAlso (tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled = E_TF_FLAG._TRUE) Then
                         ' The base band's topFreq is passed for the group to be built against.
                         setCustomGroupData(simukeIndex, eIndex, CType(j, Integer), CUSTOM_bandInfo(k).tGp(l), CHPLAN_bandInfo(k).topFreq)
                     End If

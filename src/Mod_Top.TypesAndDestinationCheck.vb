@@ -93,7 +93,7 @@ Partial Module Mod_Top
                         For ix As Integer = 0 To UBound(tMyInfo.tDest(CInt(simukeIndex)).tUpdate.tCS_GPCH)
                             ' A single enabled group on the WH band is enough, so the loop stops
                             ' at the first match.
-                            If (tMyInfo.tDest(CInt(simukeIndex)).tUpdate.tCS_GPCH(ix).gpEnabled = 1) And (tMyInfo.tDest(CInt(simukeIndex)).tUpdate.tCS_GPCH(ix).bandCode = E_R1J_BAND_CODE.WH) Then
+                            If (tMyInfo.tDest(CInt(simukeIndex)).tUpdate.tCS_GPCH(ix).gpEnabled = E_TF_FLAG._TRUE) And (tMyInfo.tDest(CInt(simukeIndex)).tUpdate.tCS_GPCH(ix).bandCode = E_R1J_BAND_CODE.WH) Then
                                 bRet = True
                                 Exit For
                             End If
