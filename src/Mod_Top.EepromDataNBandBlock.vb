@@ -60,9 +60,7 @@ Partial Module Mod_Top
         Call Read_Resource(CByte(etIdx), sBuf)
 
         ' リソースを読み込んでバイナリデータ(EEPデータ)へ変換する
-        Dim ett As Integer
-        ett = getEepType(CByte(etIdx))
-        Call Conv_Str2EEPROM_Data(CByte(ett), eep_data, sBuf)
+        Call Conv_Str2EEPROM_Data(getEepType(CByte(etIdx)), eep_data, sBuf)
         ' The output has the same page count as the resource. Only PageStartAddress is copied, so
         ' any page not written below keeps its Initialize contents.
         ReDim tAryEepRom(eIndex).tEepRom(UBound(eep_data))

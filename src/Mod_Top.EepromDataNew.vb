@@ -38,8 +38,7 @@ Partial Module Mod_Top
 
         Read_Resource(eepType, buf)
 
-        Dim EepType_PrimaryPlan As Integer = getEepType(eepType)
-        Conv_Str2EEPROM_Data(EepType_PrimaryPlan, oEeprom_Orig_Data, buf)
+        Conv_Str2EEPROM_Data(getEepType(eepType), oEeprom_Orig_Data, buf)
         ' The output has exactly as many pages as the factory image, so custom groups must fit in
         ' pages that already exist.
         ReDim tAryEepRom(eIndex).tEepRom(UBound(oEeprom_Orig_Data))

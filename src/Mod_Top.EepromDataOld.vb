@@ -13,7 +13,6 @@ Partial Module Mod_Top
         Dim rom_data_str As String = ""
         Dim i, j, k, l, romPage As Integer
 
-        Dim eepRomType As Integer
         Dim CHPLAN_bandNum As Byte
         Dim CHPLAN_bandInfo() As T_CHPLAN_BAND_INFO
         Dim CUSTOM_bandInfo() As T_CHPLAN_BAND_INFO
@@ -58,8 +57,7 @@ Partial Module Mod_Top
             'Resource**.txtの読み込み（ほぼINIファイル）
             Read_Resource(CType(eType, Byte), rom_data_str)
             'EEPROMとして展開
-            eepRomType = getEepType(CType(eType, Byte))
-            Conv_Str2EEPROM_Data(CType(eepRomType, Byte), rom_data, rom_data_str)
+            Conv_Str2EEPROM_Data(getEepType(CType(eType, Byte)), rom_data, rom_data_str)
 
             ' The image has exactly as many pages as the base resource, and added groups must fit
             ' inside it.

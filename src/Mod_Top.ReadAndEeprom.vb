@@ -20,7 +20,6 @@ Partial Module Mod_Top
         Dim num_band_block_event_blocks As Byte
 
         Dim band_specific_length As Byte
-        Dim band_specific_end_pos As Integer
 
 
         num_of_leader = tDstEep(curBandBlockTopPage).data(0)
@@ -50,10 +49,8 @@ Partial Module Mod_Top
         ' The event-block header byte is &HF0 plus the page count minus one, as setCustomGroupData
         ' writes it. Subtracting 240 and adding 1 gives the page count, so &HF2 means 3 pages and
         ' the result is the first page after them.
-        band_specific_end_pos = _
+        GetNextBandBlockTopPage = _
             top_page_of_band_specific_data + band_specific_pos + (num_band_block_event_blocks - 240) + 1
-
-        GetNextBandBlockTopPage = band_specific_end_pos
 
     End Function
 
