@@ -112,7 +112,7 @@ Partial Module Mod_Top
                         For romPage = 0 To UBound(rom_data)
                             ' Group offsets are in 32-byte pages from the band start. Example:
                             ' band at &H0400 with offset 3 starts at &H0460.
-                            pageAdr = CType(CHPLAN_bandInfo(j).bandAdr + CType(32 * CHPLAN_bandInfo(j).tGp(l).pageOffset, UInt16), UInt16)
+                            pageAdr = CHPLAN_bandInfo(j).bandAdr + CType(32 * CHPLAN_bandInfo(j).tGp(l).pageOffset, UInt16)
                             If pageAdr = rom_data(romPage).PageStartAddress Then
                                 Exit For
                             End If
@@ -289,9 +289,9 @@ Partial Module Mod_Top
                                     ' content at its new address. Each later group follows the
                                     ' previous one by its pageSize. JB fills only band 0, so tAdr
                                     ' holds band 0's slot indexes.
-                                    CUSTOM_bandInfo(j).tGp(tAdr(k)).topAdr = CType(CUSTOM_bandInfo(j).bandAdr + CHPLAN_bandInfo(j).bandSize, UInt16)
+                                    CUSTOM_bandInfo(j).tGp(tAdr(k)).topAdr = CUSTOM_bandInfo(j).bandAdr + CHPLAN_bandInfo(j).bandSize
                                 Else
-                                    CUSTOM_bandInfo(j).tGp(tAdr(k)).topAdr = CType(CUSTOM_bandInfo(j).tGp(tAdr(k - 1)).topAdr + CUSTOM_bandInfo(j).tGp(tAdr(k - 1)).pageSize, UInt16)
+                                    CUSTOM_bandInfo(j).tGp(tAdr(k)).topAdr = CUSTOM_bandInfo(j).tGp(tAdr(k - 1)).topAdr + CUSTOM_bandInfo(j).tGp(tAdr(k - 1)).pageSize
                                 End If
                             Next
                         End If
@@ -301,9 +301,9 @@ Partial Module Mod_Top
                         If CUSTOM_bandInfo(j).gpNum <> 0 Then
                             For k = 0 To CUSTOM_bandInfo(j).gpNum - 1
                                 If k = 0 Then
-                                    CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k)).topAdr = CType(CUSTOM_bandInfo(j).bandAdr + CHPLAN_bandInfo(j).bandSize, UInt16)
+                                    CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k)).topAdr = CUSTOM_bandInfo(j).bandAdr + CHPLAN_bandInfo(j).bandSize
                                 Else
-                                    CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k)).topAdr = CType(CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k - 1)).topAdr + CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k - 1)).pageSize, UInt16)
+                                    CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k)).topAdr = CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k - 1)).topAdr + CUSTOM_bandInfo(j).tGp(tMakeBand(j).gpIndex(k - 1)).pageSize
                                 End If
                             Next
                         End If
@@ -316,9 +316,9 @@ Partial Module Mod_Top
                                 If k = 0 Then
                                     ' This branch fills slots in order 0, 1, 2, so slot k is the
                                     ' k-th added group and needs no separate index list.
-                                    CUSTOM_bandInfo(j).tGp(k).topAdr = CType(CUSTOM_bandInfo(j).bandAdr + CHPLAN_bandInfo(j).bandSize, UInt16)
+                                    CUSTOM_bandInfo(j).tGp(k).topAdr = CUSTOM_bandInfo(j).bandAdr + CHPLAN_bandInfo(j).bandSize
                                 Else
-                                    CUSTOM_bandInfo(j).tGp(k).topAdr = CType(CUSTOM_bandInfo(j).tGp(k - 1).topAdr + CUSTOM_bandInfo(j).tGp(k - 1).pageSize, UInt16)
+                                    CUSTOM_bandInfo(j).tGp(k).topAdr = CUSTOM_bandInfo(j).tGp(k - 1).topAdr + CUSTOM_bandInfo(j).tGp(k - 1).pageSize
                                 End If
                             Next
                         End If
@@ -351,8 +351,8 @@ Partial Module Mod_Top
                 For j = 0 To CHPLAN_bandNum - 1
                     ' Only the addresses are rewritten, and the band count in byte 0 stays as
                     ' copied.
-                    tAryEepRom(eIndex).tEepRom(0).data(1 + (j * 2)) = CType(CUSTOM_bandInfo(j).bandAdr Mod 256, Int32)
-                    tAryEepRom(eIndex).tEepRom(0).data(2 + (j * 2)) = CType(CUSTOM_bandInfo(j).bandAdr \ 256, Int32)
+                    tAryEepRom(eIndex).tEepRom(0).data(1 + (j * 2)) = CUSTOM_bandInfo(j).bandAdr Mod 256
+                    tAryEepRom(eIndex).tEepRom(0).data(2 + (j * 2)) = CUSTOM_bandInfo(j).bandAdr \ 256
                 Next
 
                 'Band文字列が32(Space)の時はCを入れといてください
@@ -393,7 +393,7 @@ Partial Module Mod_Top
                             ' Group j sets a bit in allData(j \ 8). The bytes are written in
                             ' reverse, so groups 0 to 7 go to byte 13, groups 8 to 11 to byte 12,
                             ' and bytes 10 and 11 stay 0.
-                            allData(j \ 8) += CType(tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit8Value(j Mod 8), Byte)
+                            allData(j \ 8) += tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit8Value(j Mod 8)
                         End If
                     Next
 
@@ -405,7 +405,7 @@ Partial Module Mod_Top
                     For j = 0 To tMyInfo.customGpNumForJ34B - 1
                         ' J34B counts a group as enabled only when its band code is CH_PLAN_J3, CH_PLAN_J4 or CH_PLAN_JB.
                         If tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_J3 Or tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_J4 Or tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).bandCode = CH_PLAN_JB Then
-                            allData(j \ 8) += CType(tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit8Value(j Mod 8), Byte)
+                            allData(j \ 8) += tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit8Value(j Mod 8)
                         End If
                     Next
 
@@ -417,7 +417,7 @@ Partial Module Mod_Top
                     For j = 0 To CUSTOM_GP_NUM - 1
                         ' Unlike JB and J34B, no band code is checked here, so every group's
                         ' gpEnabled is added.
-                        allData(j \ 8) += CType(tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit16Value(j Mod 8), UInt16)
+                        allData(j \ 8) += tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled * Bit16Value(j Mod 8)
                     Next
                     tAryEepRom(eIndex).tEepRom(3).data(10) = allData(3)
                     tAryEepRom(eIndex).tEepRom(3).data(11) = allData(2)
@@ -453,21 +453,21 @@ Partial Module Mod_Top
                             ' Example: j = 5 uses page 6 bytes 10 and 11. With 12 groups only page
                             ' 6 is used.
                             If j < 32 / 2 Then
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256, Int32)
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr \ 256, Int32)
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CUSTOM_bandInfo(k).tGp(l).topAdr \ 256
                             Else
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256, Int32)
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr \ 256, Int32)
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CUSTOM_bandInfo(k).tGp(l).topAdr \ 256
                             End If
                         Else
                             'J-Bandが見つからなかった
                             tAryEepRom(eIndex).tEepRom(5).data(j) = 0
                             If j < 32 / 2 Then
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CType(&HFF, Int32)
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CType(&HFF, Int32)
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = &HFF
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = &HFF
                             Else
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CType(&HFF, Int32)
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CType(&HFF, Int32)
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = &HFF
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = &HFF
                             End If
                         End If
                     ElseIf makeBand = E_MAKE_BAND.J34B Then
@@ -477,21 +477,21 @@ Partial Module Mod_Top
                             If resFound = True Then
                                 tAryEepRom(eIndex).tEepRom(5).data(j) = GetBandCodeFromBandIndexForDWR_S02D_J34B(CType(simukeIndex, Byte), CType(k, Byte))
                                 If j < 32 / 2 Then
-                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256, Int32)
-                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr \ 256, Int32)
+                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256
+                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CUSTOM_bandInfo(k).tGp(l).topAdr \ 256
                                 Else
-                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256, Int32)
-                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr \ 256, Int32)
+                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256
+                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CUSTOM_bandInfo(k).tGp(l).topAdr \ 256
                                 End If
                             Else
                                 'Ｊバンドが見つからなかった
                                 tAryEepRom(eIndex).tEepRom(5).data(j) = 0
                                 If j < 32 / 2 Then
-                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CType(&HFF, Int32)
-                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CType(&HFF, Int32)
+                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = &HFF
+                                    tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = &HFF
                                 Else
-                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CType(&HFF, Int32)
-                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CType(&HFF, Int32)
+                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = &HFF
+                                    tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = &HFF
                                 End If
                             End If
                         End If
@@ -499,21 +499,21 @@ Partial Module Mod_Top
                         If resFound = True Then
                             tAryEepRom(eIndex).tEepRom(5).data(j) = GetBandCodeFromBandIndex(CType(simukeIndex, Byte), CType(k, Byte))
                             If j < 32 / 2 Then
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256, Int32)
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr \ 256, Int32)
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CUSTOM_bandInfo(k).tGp(l).topAdr \ 256
                             Else
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256, Int32)
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CType(CUSTOM_bandInfo(k).tGp(l).topAdr \ 256, Int32)
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CUSTOM_bandInfo(k).tGp(l).topAdr Mod 256
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CUSTOM_bandInfo(k).tGp(l).topAdr \ 256
                             End If
                         Else
                             'Ｊバンドが見つからなかった
                             tAryEepRom(eIndex).tEepRom(5).data(j) = 0
                             If j < 32 / 2 Then
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = CType(&HFF, Int32)
-                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = CType(&HFF, Int32)
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 0) = &HFF
+                                tAryEepRom(eIndex).tEepRom(6).data(2 * j + 1) = &HFF
                             Else
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = CType(&HFF, Int32)
-                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = CType(&HFF, Int32)
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 0)) = &HFF
+                                tAryEepRom(eIndex).tEepRom(7).data(CInt(2 * (j - 32 / 2) + 1)) = &HFF
                             End If
                         End If
                     End If
@@ -525,17 +525,17 @@ Partial Module Mod_Top
                     ' JB uses only TV band entry 4. Every other guard entry becomes &HFF and only
                     ' bit 4 can be set in the use flags.
                     tAryEepRom(eIndex).tEepRom(3).data(15) = tMyInfo.tDest(simukeIndex).tUpdate.tvBandNum
-                    useFlagData = CType(Bit16Value(4) * tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(4).useFlag, UInt16)
+                    useFlagData = Bit16Value(4) * tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(4).useFlag
                     ' The use flags are stored as 16 bits, low byte first.
-                    tAryEepRom(eIndex).tEepRom(3).data(16) = CType(useFlagData Mod 256, Int32)
-                    tAryEepRom(eIndex).tEepRom(3).data(17) = CType(useFlagData \ 256, Int32)
+                    tAryEepRom(eIndex).tEepRom(3).data(16) = useFlagData Mod 256
+                    tAryEepRom(eIndex).tEepRom(3).data(17) = useFlagData \ 256
                     For j = 0 To 15
                         If j = 4 Then
                             tAryEepRom(eIndex).tEepRom(4).data(0 + j) = tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(4).guardBand_L
                             tAryEepRom(eIndex).tEepRom(4).data(16 + j) = tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(4).guardBand_H
                         Else
-                            tAryEepRom(eIndex).tEepRom(4).data(0 + j) = CType(&HFF, Int32)
-                            tAryEepRom(eIndex).tEepRom(4).data(16 + j) = CType(&HFF, Int32)
+                            tAryEepRom(eIndex).tEepRom(4).data(0 + j) = &HFF
+                            tAryEepRom(eIndex).tEepRom(4).data(16 + j) = &HFF
                         End If
                     Next
 
@@ -548,18 +548,18 @@ Partial Module Mod_Top
                         ' Entries beyond the configured TV band list get &HFF guards and no use
                         ' flag bit.
                         If j <= UBound(tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand) Then
-                            useFlagData += CType(Bit16Value(j) * tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).useFlag, UInt16)
+                            useFlagData += Bit16Value(j) * tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).useFlag
                         End If
                     Next
-                    tAryEepRom(eIndex).tEepRom(3).data(16) = CType(useFlagData Mod 256, Int32)
-                    tAryEepRom(eIndex).tEepRom(3).data(17) = CType(useFlagData \ 256, Int32)
+                    tAryEepRom(eIndex).tEepRom(3).data(16) = useFlagData Mod 256
+                    tAryEepRom(eIndex).tEepRom(3).data(17) = useFlagData \ 256
                     For j = 2 To 15
                         If j <= UBound(tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand) Then
                             tAryEepRom(eIndex).tEepRom(4).data(0 + j) = tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).guardBand_L
                             tAryEepRom(eIndex).tEepRom(4).data(16 + j) = tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).guardBand_H
                         Else
-                            tAryEepRom(eIndex).tEepRom(4).data(0 + j) = CType(&HFF, Int32)
-                            tAryEepRom(eIndex).tEepRom(4).data(16 + j) = CType(&HFF, Int32)
+                            tAryEepRom(eIndex).tEepRom(4).data(0 + j) = &HFF
+                            tAryEepRom(eIndex).tEepRom(4).data(16 + j) = &HFF
                         End If
                     Next
                 Else
@@ -567,20 +567,20 @@ Partial Module Mod_Top
                     useFlagData = 0
                     For j = 0 To 15
                         If j <= UBound(tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand) Then
-                            useFlagData += CType(Bit16Value(j) * tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).useFlag, UInt16)
+                            useFlagData += Bit16Value(j) * tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).useFlag
                         End If
                     Next
 
-                    tAryEepRom(eIndex).tEepRom(3).data(16) = CType(useFlagData Mod 256, Int32)
-                    tAryEepRom(eIndex).tEepRom(3).data(17) = CType(useFlagData \ 256, Int32)
+                    tAryEepRom(eIndex).tEepRom(3).data(16) = useFlagData Mod 256
+                    tAryEepRom(eIndex).tEepRom(3).data(17) = useFlagData \ 256
 
                     For j = 0 To 15
                         If j <= UBound(tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand) Then
                             tAryEepRom(eIndex).tEepRom(4).data(0 + j) = tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).guardBand_L
                             tAryEepRom(eIndex).tEepRom(4).data(16 + j) = tMyInfo.tDest(simukeIndex).tUpdate.tCS_TVBand(j).guardBand_H
                         Else
-                            tAryEepRom(eIndex).tEepRom(4).data(0 + j) = CType(&HFF, Int32)
-                            tAryEepRom(eIndex).tEepRom(4).data(16 + j) = CType(&HFF, Int32)
+                            tAryEepRom(eIndex).tEepRom(4).data(0 + j) = &HFF
+                            tAryEepRom(eIndex).tEepRom(4).data(16 + j) = &HFF
                         End If
                     Next
 
@@ -618,7 +618,7 @@ Partial Module Mod_Top
                         End If
                     Next
                     ' The header's group count becomes the original count plus the added groups.
-                    tAryEepRom(eIndex).tEepRom(pageOffset).data(13) = CType(CHPLAN_bandInfo(j).gpNum + CUSTOM_bandInfo(j).gpNum, Byte)
+                    tAryEepRom(eIndex).tEepRom(pageOffset).data(13) = CHPLAN_bandInfo(j).gpNum + CUSTOM_bandInfo(j).gpNum
                     'GPの後ろにCustomGPのPageOffsetを追加する
                     'このときのGPに書かれるべき内容は後でセットする。
                     If makeBand = E_MAKE_BAND.JB Then
@@ -714,7 +714,7 @@ Partial Module Mod_Top
                     ' equal to E_TF_FLAG._TRUE. Disabled groups still keep their reserved pages and addresses.
                     If (resFound = True) AndAlso (tMyInfo.tDest(simukeIndex).tUpdate.tCS_GPCH(j).gpEnabled = E_TF_FLAG._TRUE) Then
                         ' The base band's topFreq is passed for the group to be built against.
-                        setCustomGroupData(simukeIndex, eIndex, CType(j, Integer), CUSTOM_bandInfo(k).tGp(l), CHPLAN_bandInfo(k).topFreq)
+                        setCustomGroupData(simukeIndex, eIndex, j, CUSTOM_bandInfo(k).tGp(l), CHPLAN_bandInfo(k).topFreq)
                     End If
                 Next
             End If
