@@ -187,7 +187,7 @@ Partial Module Mod_Top
                         ' Byte 0 of a group's first page holds &HF0 plus its page count minus one.
                         ' For example, &HF1 gives 2 pages, which is 64 bytes. The band size starts
                         ' at &H40 for the band's own two heading pages.
-                        oldTopPageAdr(i).bandSize += CInt(eep_data(x).data(0) - &HF0 + 1) * &H20
+                        oldTopPageAdr(i).bandSize += (eep_data(x).data(0) - &HF0 + 1) * &H20
                         oldTopPageAdr(i).tGp(j).pageSize = (eep_data(x).data(0) - &HF0 + 1) * &H20
                     Next
                 End If
