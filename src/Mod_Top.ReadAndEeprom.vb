@@ -425,9 +425,9 @@ ERR_:
                                                                 tTreeView.tParent(parentNodeIndex).tChild(childNodeIndex).chPlanType _
                                                           )
 
-                ' 0 means this region and plan kind have no known size, and the read ends with
+                ' E_EEPSIZE.SIZE_NONE means this region and plan kind have no known size, and the read ends with
                 ' False.
-                If eepromKind = 0 Then
+                If eepromKind = E_EEPSIZE.SIZE_NONE Then
                     GoTo ERR_
                 End If
 
@@ -442,11 +442,11 @@ ERR_:
                         Case E_EEPSIZE.SIZE1K, E_EEPSIZE.SIZE2K
                             ' Page i of a 1K or 2K image starts at &H200 + 32 * i, so page 3 is at
                             ' &H260. GetEepRomTopPage finds pages only by these exact addresses.
-                            EepromData_Read(i).PageStartAddress = &H200 + &H20 * i
+                            EepromData_Read(i).PageStartAddress = EEP_CNT_PAGE_NUM_0512 + EEPROM_PAGE_SIZE * i
 
                         Case E_EEPSIZE.SIZE4K
                             ' 4K images start at &H600, so page 3 is at &H660.
-                            EepromData_Read(i).PageStartAddress = &H600 + 32 * i
+                            EepromData_Read(i).PageStartAddress = EEP_CNT_PAGE_NUM_1536 + EEPROM_PAGE_SIZE * i
 
                         Case Else
                             GoTo ERR_
@@ -510,7 +510,7 @@ ERR_:
                 '-----Readする為のEeprom格納領域初期化-----
                 eepromKind = getEepSizeFromChPlanKindIndex(tTreeView.tParent(parentNodeIndex).tChild(childNodeIndex).chPlanType)
 
-                If eepromKind = 0 Then
+                If eepromKind = E_EEPSIZE.SIZE_NONE Then
                     GoTo ERR_
                 End If
 
@@ -523,10 +523,10 @@ ERR_:
                     Select Case eepromKind
 
                         Case E_EEPSIZE.SIZE1K, E_EEPSIZE.SIZE2K
-                            EepromData_Read(i).PageStartAddress = &H200 + &H20 * i
+                            EepromData_Read(i).PageStartAddress = EEP_CNT_PAGE_NUM_0512 + EEPROM_PAGE_SIZE * i
 
                         Case E_EEPSIZE.SIZE4K
-                            EepromData_Read(i).PageStartAddress = &H600 + 32 * i
+                            EepromData_Read(i).PageStartAddress = EEP_CNT_PAGE_NUM_1536 + EEPROM_PAGE_SIZE * i
 
                         Case Else
                             GoTo ERR_
@@ -550,13 +550,13 @@ ERR_:
                     ' Each Ethernet model type uses its own port. Any other model type keeps
                     ' portNum at 0.
                     Case E_MODEL_TYPE_INDEX.DWR_R01D
-                        portNum = 50000
+                        portNum = TCP_BOOT_R01D_DEST_PORT
                     Case E_MODEL_TYPE_INDEX.DWR_R02D
-                        portNum = 50001
+                        portNum = TCP_BOOT_R02D_DEST_PORT
                     Case E_MODEL_TYPE_INDEX.DWR_R02DN
-                        portNum = 50002
+                        portNum = TCP_BOOT_R02DN_DEST_PORT
                     Case E_MODEL_TYPE_INDEX.DWR_P01DN_ETHER
-                        portNum = 50003
+                        portNum = TCP_BOOT_P01DN_DEST_PORT
                 End Select
 
                 'EV3の箱にソケット通信で接続する

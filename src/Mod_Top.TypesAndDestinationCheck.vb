@@ -291,7 +291,7 @@ Partial Module Mod_Top
 
         ' Check Destination
         If CmdUdpConnectionRequest(tMyInfo.tComEther(wrIndex).ipAdr, 1, RcvData_Ether) = True Then
-            If ConnectTarget(tMyInfo.tComEther(wrIndex).ipAdr, 51000) = True Then
+            If ConnectTarget(tMyInfo.tComEther(wrIndex).ipAdr, TCP_APL_DEST_PORT) = True Then
                 If CmdDestinationCode(0, tmpByte) = True Then
                     If tMyInfo.tComEther(wrIndex).destCode = tmpByte Then
                         reConfirmDestinationForEther = E_DEST_CHECK.OK
