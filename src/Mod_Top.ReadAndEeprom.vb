@@ -432,7 +432,7 @@ ERR_:
                 End If
 
                 '-----ReadするためのEeprom格納領域初期化-----
-                ReDim EepromData_Read(eepromKind - E_TF_FLAG._FALSE)
+                ReDim EepromData_Read(eepromKind)
 
                 For i = 0 To UBound(EepromData_Read)
                     EepromData_Read(i).Initialize()
@@ -515,7 +515,7 @@ ERR_:
                 End If
 
                 '-----ReadするためのEeprom格納領域初期化-----
-                ReDim EepromData_Read(eepromKind - E_TF_FLAG._FALSE)
+                ReDim EepromData_Read(eepromKind)
 
                 For i = 0 To UBound(EepromData_Read)
                     EepromData_Read(i).Initialize()
