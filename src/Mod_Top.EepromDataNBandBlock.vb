@@ -18,13 +18,13 @@ Partial Module Mod_Top
         ' returns False. In that case tAryEepRom(eIndex) is left partly written.
         On Error GoTo ErrorHandler
 
-        Dim readlen As Integer = 0
+        Dim blockTopPage As Integer = 0
         Dim AdrTable() As Integer = Nothing
         Dim NewAdrTable() As Integer = Nothing
         Dim simukeIndex() As E_SIMUKE_INDEX = Nothing
         Dim idx As Integer
         Dim i As Integer, j As Integer, x As Integer, k As Integer, bandNum As Integer
-        Dim oldBandSize As UShort, stBandSize As Integer
+        Dim pageAdr As UShort, stBandSize As Integer
         Dim stGroupAdr() As T_CHPLAN_BAND_INFO = Nothing
         Dim topPage As Integer
         Dim oldTopPageAdr() As T_CHPLAN_BAND_INFO = Nothing
@@ -46,8 +46,8 @@ Partial Module Mod_Top
         Dim dvIdx As Integer
         Dim srcIdx As Integer
 
-        Dim byteyomikomisyorisuu As Integer = IniFileData.location
-        Dim adrBuf(3) As Byte
+        Dim fileLocation As Integer = IniFileData.location
+        Dim gpEnableBits(3) As Byte
 
         topPage = 0
 
@@ -112,7 +112,7 @@ Partial Module Mod_Top
 
         '仕向対応情報ページ(ダウンロード情報)を保存
         eepIdx = 0
-        readlen = NewAdrTable(cjIdx)
+        blockTopPage = NewAdrTable(cjIdx)
         ' Copies 256 bytes, which is 8 pages of 32. eepIdx moves to the next page after byte &H1F
         ' of each page.
         For i = 0 To 255
@@ -177,10 +177,10 @@ Partial Module Mod_Top
                         ' UBound, so the next line raises an error and the function returns False.
                         For x = AdrTable(cjIdx) To UBound(eep_data)
                             '先頭アドレスとぺ-ジオフセットで現在のページ位置を取得
-                            oldBandSize = oldTopPageAdr(i).bandAdr + CUShort(&H20 * oldTopPageAdr(i).tGp(j).pageOffset)
+                            pageAdr = oldTopPageAdr(i).bandAdr + CUShort(&H20 * oldTopPageAdr(i).tGp(j).pageOffset)
                             'ページ開始アドレスで現在の帯域サイズを加算していく
 
-                            If oldBandSize = eep_data(x).PageStartAddress Then
+                            If pageAdr = eep_data(x).PageStartAddress Then
                                 Exit For
                             End If
                         Next
@@ -339,13 +339,13 @@ Partial Module Mod_Top
 
             '帯域データをコピー
             eepIdx = 0
-            readlen = NewAdrTable(cjIdx)
+            blockTopPage = NewAdrTable(cjIdx)
 
             '連続したアドレスへコピーする
             '１ページが満たされたなら、次のeepIdxへ
             For i = 0 To 255
                 ' Copies the block's first 8 pages from its resource start to its new start.
-                tAryEepRom(eIndex).tEepRom(readlen + eepIdx).data(i Mod &H20) = eep_data(AdrTable(cjIdx) + eepIdx).data(i Mod &H20)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + eepIdx).data(i Mod &H20) = eep_data(AdrTable(cjIdx) + eepIdx).data(i Mod &H20)
                 If i <> 0 AndAlso i Mod &H20 = &H1F Then
                     eepIdx += 1 'EEPページを超えてたら、次のページ
                 End If
@@ -356,62 +356,62 @@ Partial Module Mod_Top
             For i = 0 To bandNum - 1
                 ' The band address table is rewritten little-endian from byte 1 of the block's
                 ' first page.
-                tAryEepRom(eIndex).tEepRom(readlen + 0).data(1 + (i * 2)) = CByte(stGroupAdr(i).bandAdr Mod &H100)
-                tAryEepRom(eIndex).tEepRom(readlen + 0).data(2 + (i * 2)) = CByte(stGroupAdr(i).bandAdr \ &H100)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 0).data(1 + (i * 2)) = CByte(stGroupAdr(i).bandAdr Mod &H100)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 0).data(2 + (i * 2)) = CByte(stGroupAdr(i).bandAdr \ &H100)
             Next
 
             '仕向地対応
             If isCustomizedForNBandBlock(cj) = True Then
 
                 For i = 0 To 7
-                    If tAryEepRom(eIndex).tEepRom(readlen + 1).data(2 + i) = CByte(32) Then
-                        tAryEepRom(eIndex).tEepRom(readlen + 1).data(2 + i) = CByte(67)
+                    If tAryEepRom(eIndex).tEepRom(blockTopPage + 1).data(2 + i) = CByte(32) Then
+                        tAryEepRom(eIndex).tEepRom(blockTopPage + 1).data(2 + i) = CByte(67)
                         Exit For
                     End If
                 Next
 
-                tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H12) = CByte(12)
-                tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H13) = CByte(24)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H12) = CByte(12)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H13) = CByte(24)
 
                 ' The name field is 8 characters, padded with spaces and followed by a 0 byte at
                 ' index 8. A character whose Asc value does not fit a Byte raises an error, and
                 ' the function returns False.
                 For i = 0 To 8 '仕向地名出力
                     If i = 8 Then
-                        tAryEepRom(eIndex).tEepRom(readlen + 3).data(i) = CByte(0)
+                        tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(i) = CByte(0)
                     ElseIf tMyInfo.tDest(cj).tUpdate.customName.Length > i Then
-                        tAryEepRom(eIndex).tEepRom(readlen + 3).data(i) = Asc(Mid(tMyInfo.tDest(cj).tUpdate.customName, 1 + i, 1))
+                        tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(i) = Asc(Mid(tMyInfo.tDest(cj).tUpdate.customName, 1 + i, 1))
                     Else
-                        tAryEepRom(eIndex).tEepRom(readlen + 3).data(i) = CByte(Asc(" "))
+                        tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(i) = CByte(Asc(" "))
                     End If
                 Next
-                tAryEepRom(eIndex).tEepRom(readlen + 3).data(9) = tMyInfo.tDest(cj).tUpdate.customType ' 仕向地設定
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(9) = tMyInfo.tDest(cj).tUpdate.customType ' 仕向地設定
                 '使用チャネルの組み立て
-                For i = 0 To UBound(adrBuf)
-                    adrBuf(i) = CByte(0)
+                For i = 0 To UBound(gpEnableBits)
+                    gpEnableBits(i) = CByte(0)
                 Next
 
                 If makeBandMode = E_MAKE_BAND.JB Then
                     For i = 0 To CUSTOM_GP_NUM - 1
                         If (tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).bandCode = CH_PLAN_JB) Then
-                            ' Groups 0-7 set bits in adrBuf(0) and groups 8-11 in adrBuf(1). The
-                            ' buffer is written in reverse, so adrBuf(0) ends up at &HD.
-                            adrBuf(i \ 8) += tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).gpEnabled * Bit8Value(i Mod 8)
+                            ' Groups 0-7 set bits in gpEnableBits(0) and groups 8-11 in gpEnableBits(1). The
+                            ' buffer is written in reverse, so gpEnableBits(0) ends up at &HD.
+                            gpEnableBits(i \ 8) += tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).gpEnabled * Bit8Value(i Mod 8)
                         End If
                     Next
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HA) = adrBuf(3)
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HB) = adrBuf(2)
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HC) = adrBuf(1)
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HD) = adrBuf(0)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HA) = gpEnableBits(3)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HB) = gpEnableBits(2)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HC) = gpEnableBits(1)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HD) = gpEnableBits(0)
                 Else
                     For i = 0 To CUSTOM_GP_NUM - 1
-                        adrBuf(i \ 8) += tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).gpEnabled * Bit16Value(i Mod 8)
+                        gpEnableBits(i \ 8) += tMyInfo.tDest(cj).tUpdate.tCS_GPCH(i).gpEnabled * Bit16Value(i Mod 8)
                     Next
 
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HA) = adrBuf(3)
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HB) = adrBuf(2)
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HC) = adrBuf(1)
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HD) = adrBuf(0)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HA) = gpEnableBits(3)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HB) = gpEnableBits(2)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HC) = gpEnableBits(1)
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HD) = gpEnableBits(0)
                 End If
 
                 ' Finds the band i and slot x holding custom group j. The writes below rely on i
@@ -436,65 +436,65 @@ Partial Module Mod_Top
                     Next
                     If makeBandMode = E_MAKE_BAND.JB Then
                         If useFlag = True Then
-                            tAryEepRom(eIndex).tEepRom(readlen + 5).data(j) = CH_PLAN_JB
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 5).data(j) = CH_PLAN_JB
                             If j < 16 Then
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
                             Else
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
                             End If
                         Else
-                            tAryEepRom(eIndex).tEepRom(readlen + 5).data(j) = 0
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 5).data(j) = 0
                             If j < 16 Then
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 0) = &HFF
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 1) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 0) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 1) = &HFF
                             Else
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 0) = &HFF
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 1) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 0) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 1) = &HFF
                             End If
                         End If
                     Else
                         If useFlag = True Then
-                            tAryEepRom(eIndex).tEepRom(readlen + 5).data(j) = GetBandCodeFromBandIndex(CByte(cj), CByte(i))
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 5).data(j) = GetBandCodeFromBandIndex(CByte(cj), CByte(i))
                             If j < 16 Then
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
                             Else
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 0) = stGroupAdr(i).tGp(x).topAdr Mod &H100
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 1) = stGroupAdr(i).tGp(x).topAdr \ &H100
                             End If
                         Else
-                            tAryEepRom(eIndex).tEepRom(readlen + 5).data(j) = 0
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 5).data(j) = 0
                             If j < 16 Then
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 0) = &HFF
-                                tAryEepRom(eIndex).tEepRom(readlen + 6).data((2 * j) + 1) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 0) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 6).data((2 * j) + 1) = &HFF
                             Else
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 0) = &HFF
-                                tAryEepRom(eIndex).tEepRom(readlen + 7).data((2 * (j - 16)) + 1) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 0) = &HFF
+                                tAryEepRom(eIndex).tEepRom(blockTopPage + 7).data((2 * (j - 16)) + 1) = &HFF
                             End If
                         End If
                     End If
                 Next
 
                 If makeBandMode = E_MAKE_BAND.JB Then
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HF) = tMyInfo.tDest(cj).tUpdate.tvBandNum
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HF) = tMyInfo.tDest(cj).tUpdate.tvBandNum
                     ' JB mode writes only TV band 4. Every other guard slot gets &HFF.
                     tvb = Bit16Value(4) * tMyInfo.tDest(cj).tUpdate.tCS_TVBand(4).useFlag
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H10) = tvb Mod &H100
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H11) = tvb \ &H100
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H10) = tvb Mod &H100
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H11) = tvb \ &H100
                     For i = 0 To 15
                         If i = 4 Then
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(0 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(4).guardBand_L
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(&H10 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(4).guardBand_H
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(0 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(4).guardBand_L
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(&H10 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(4).guardBand_H
                         Else
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(0 + i) = &HFF
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(&H10 + i) = &HFF
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(0 + i) = &HFF
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(&H10 + i) = &HFF
                         End If
                     Next
 
                 Else
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HF) = tMyInfo.tDest(cj).tUpdate.tvBandNum
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HF) = tMyInfo.tDest(cj).tUpdate.tvBandNum
                     tvb = 0
                     ' TV bands beyond the user's array, or beyond 16, are left out of the mask and
                     ' get &HFF guard bytes. The mask is stored low byte at &H10 and high byte at
@@ -504,24 +504,24 @@ Partial Module Mod_Top
                             tvb += Bit16Value(i) * tMyInfo.tDest(cj).tUpdate.tCS_TVBand(i).useFlag
                         End If
                     Next
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H10) = tvb Mod &H100
-                    tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H11) = tvb \ &H100
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H10) = tvb Mod &H100
+                    tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H11) = tvb \ &H100
 
                     For i = 0 To 15
                         If i <= UBound(tMyInfo.tDest(cj).tUpdate.tCS_TVBand) Then
                             ' On page +4, low guard values go in bytes 0-15 and high guard values
                             ' in bytes &H10-&H1F.
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(0 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(i).guardBand_L
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(&H10 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(i).guardBand_H
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(0 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(i).guardBand_L
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(&H10 + i) = tMyInfo.tDest(cj).tUpdate.tCS_TVBand(i).guardBand_H
                         Else
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(0 + i) = &HFF
-                            tAryEepRom(eIndex).tEepRom(readlen + 4).data(&H10 + i) = &HFF
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(0 + i) = &HFF
+                            tAryEepRom(eIndex).tEepRom(blockTopPage + 4).data(&H10 + i) = &HFF
                         End If
                     Next
                 End If
 
                 '使用Str数設定
-                tAryEepRom(eIndex).tEepRom(readlen + 3).data(&HE) = tMyInfo.tDest(cj).tUpdate.customFlag
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&HE) = tMyInfo.tDest(cj).tUpdate.customFlag
 
                 ' For each band, copies its original bytes page by page from the resource into its
                 ' new position. It then sets the group count at &HD to old plus new groups, and
@@ -634,8 +634,8 @@ Partial Module Mod_Top
                 Next
 
                 '帯域見出しを作り直し
-                tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H12) = CByte(12)
-                tAryEepRom(eIndex).tEepRom(readlen + 3).data(&H13) = CByte(24)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H12) = CByte(12)
+                tAryEepRom(eIndex).tEepRom(blockTopPage + 3).data(&H13) = CByte(24)
             End If
 
             If cjIdx <> UBound(simukeIndex) Then

@@ -12,7 +12,7 @@ Partial Module Mod_Top
         On Error GoTo Err_Proc
         Dim oEeprom_Orig_Data() As T_EEPROM_DATA = Nothing
         Dim buf As String = ""
-        Dim bTopPage As Boolean = False
+        Dim bFound As Boolean = False
         Dim iFileLocation As Integer = IniFileData.location
         Dim cTmpVal(3) As Byte
         Dim cPushGpIndex() As Byte
@@ -128,7 +128,7 @@ Partial Module Mod_Top
 
         Dim iPageIndex As Integer
         Dim iBandIndex As Integer
-        Dim iPageSize As Byte
+        Dim iEnabledChNum As Byte
         Dim maxNum As Byte
 
         ReDim cPushGpIndex(0)
@@ -141,20 +141,20 @@ Partial Module Mod_Top
                 maxNum = UBound(tPushPlan(iBandIndex).tGp)
                 If tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(iBpIndex).bandCode = CH_PLAN_JB Then
 
-                    iPageSize = getCustomGpEnabledChNum(eSimuke, iBpIndex)
+                    iEnabledChNum = getCustomGpEnabledChNum(eSimuke, iBpIndex)
 
                     ' Groups with no enabled channels are not placed. They later get &HFF
                     ' addresses and a zero band code.
-                    If iPageSize <> 0 Then
+                    If iEnabledChNum <> 0 Then
 
                         ReDim Preserve tPushPlan(iBandIndex).tGp(UBound(tPushPlan(iBandIndex).tGp) + 1)
                         tPushPlan(iBandIndex).tGp(UBound(tPushPlan(iBandIndex).tGp)).Initialize()
                         ' Size is 12 header bytes plus 2 per enabled channel, in whole 32-byte
                         ' pages, and an exact multiple still gets one more page. 5 channels give
                         ' 22 bytes, which is 32. 10 channels give 32 bytes, which is 64.
-                        tPushPlan(iBandIndex).bandSize += ((12 + 2 * iPageSize) \ 32 + 1) * 32
+                        tPushPlan(iBandIndex).bandSize += ((12 + 2 * iEnabledChNum) \ 32 + 1) * 32
                         tPushPlan(iBandIndex).gpNum += 1
-                        tPushPlan(iBandIndex).tGp(maxNum).pageSize = ((12 + 2 * iPageSize) \ 32 + 1) * 32
+                        tPushPlan(iBandIndex).tGp(maxNum).pageSize = ((12 + 2 * iEnabledChNum) \ 32 + 1) * 32
                         tPushPlan(iBandIndex).tGp(maxNum).cgIndex = iBpIndex
 
                         '0.0.7 effect以降の追加
@@ -183,15 +183,15 @@ Partial Module Mod_Top
 
                     iBandIndex -= 2
                     maxNum = UBound(tPushPlan(iBandIndex).tGp)
-                    iPageSize = getCustomGpEnabledChNum(eSimuke, iBpIndex)
+                    iEnabledChNum = getCustomGpEnabledChNum(eSimuke, iBpIndex)
 
-                    If iPageSize <> 0 Then
+                    If iEnabledChNum <> 0 Then
 
                         ReDim Preserve tPushPlan(iBandIndex).tGp(UBound(tPushPlan(iBandIndex).tGp) + 1)
                         tPushPlan(iBandIndex).tGp(UBound(tPushPlan(iBandIndex).tGp)).Initialize()
-                        tPushPlan(iBandIndex).bandSize += ((12 + 2 * iPageSize) \ 32 + 1) * 32
+                        tPushPlan(iBandIndex).bandSize += ((12 + 2 * iEnabledChNum) \ 32 + 1) * 32
                         tPushPlan(iBandIndex).gpNum += 1
-                        tPushPlan(iBandIndex).tGp(maxNum).pageSize = ((12 + 2 * iPageSize) \ 32 + 1) * 32
+                        tPushPlan(iBandIndex).tGp(maxNum).pageSize = ((12 + 2 * iEnabledChNum) \ 32 + 1) * 32
                         tPushPlan(iBandIndex).tGp(maxNum).cgIndex = iBpIndex
 
                         tGpIndex(iBandIndex).gpIndex(UBound(tGpIndex(iBandIndex).gpIndex)) = maxNum
@@ -215,15 +215,15 @@ Partial Module Mod_Top
                 iBandIndex = GetBandIndexFromBandCode(tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(iBpIndex).bandCode, eSimuke)
                 maxNum = UBound(tPushPlan(iBandIndex).tGp)
 
-                iPageSize = getCustomGpEnabledChNum(eSimuke, iBpIndex)
+                iEnabledChNum = getCustomGpEnabledChNum(eSimuke, iBpIndex)
 
-                If iPageSize <> 0 Then
+                If iEnabledChNum <> 0 Then
 
                     ReDim Preserve tPushPlan(iBandIndex).tGp(UBound(tPushPlan(iBandIndex).tGp) + 1)
                     tPushPlan(iBandIndex).tGp(UBound(tPushPlan(iBandIndex).tGp)).Initialize()
-                    tPushPlan(iBandIndex).bandSize += ((12 + 2 * iPageSize) \ 32 + 1) * 32
+                    tPushPlan(iBandIndex).bandSize += ((12 + 2 * iEnabledChNum) \ 32 + 1) * 32
                     tPushPlan(iBandIndex).gpNum += 1
-                    tPushPlan(iBandIndex).tGp(maxNum).pageSize = ((12 + 2 * iPageSize) \ 32 + 1) * 32
+                    tPushPlan(iBandIndex).tGp(maxNum).pageSize = ((12 + 2 * iEnabledChNum) \ 32 + 1) * 32
                     tPushPlan(iBandIndex).tGp(maxNum).cgIndex = iBpIndex
 
                 End If
@@ -402,26 +402,26 @@ Partial Module Mod_Top
         ' found position, and the writes below rely on that.
         For bpIndex = 0 To iGPCHMaxNum - 1
 
-            bTopPage = False
+            bFound = False
             For iBandIndex = 0 To bandNum - 1
                 If tPushPlan(iBandIndex).gpNum <> 0 Then
                     For iGpIndex = 0 To UBound(tPushPlan(iBandIndex).tGp)
 
                         If tPushPlan(iBandIndex).tGp(iGpIndex).cgIndex = bpIndex Then
-                            bTopPage = True
+                            bFound = True
                             Exit For
                         End If
 
                     Next
 
-                    If bTopPage Then Exit For
+                    If bFound Then Exit For
                 End If
             Next
 
 
             If makeBandType = E_MAKE_BAND.JB Then
 
-                If bTopPage Then
+                If bFound Then
 
                     ' Page 5 holds one band code byte per group. Pages 6 and 7 hold 16
                     ' little-endian group addresses each, and unplaced groups get code 0 and
@@ -446,7 +446,7 @@ Partial Module Mod_Top
                 End If
 
             ElseIf makeBandType = E_MAKE_BAND.J34B Then
-                If bTopPage Then
+                If bFound Then
 
                     tAryEepRom(eIndex).tEepRom(5).data(bpIndex) = GetBandCodeFromBandIndexForDWR_S02D_J34B(eSimuke, iBandIndex)
                     If bpIndex < 16 Then
@@ -468,7 +468,7 @@ Partial Module Mod_Top
                 End If
             Else
 
-                If bTopPage Then
+                If bFound Then
 
                     tAryEepRom(eIndex).tEepRom(5).data(bpIndex) = GetBandCodeFromBandIndex(eSimuke, iBandIndex)
                     If bpIndex < 16 Then
@@ -656,25 +656,25 @@ Partial Module Mod_Top
         ' out above.
         For bpIndex = 0 To iGPCHMaxNum - 1
 
-            bTopPage = False
+            bFound = False
             For iBandIndex = 0 To bandNum - 1
                 If tPushPlan(iBandIndex).gpNum <> 0 Then
                     For iGpIndex = 0 To UBound(tPushPlan(iBandIndex).tGp)
 
                         If tPushPlan(iBandIndex).tGp(iGpIndex).cgIndex = bpIndex Then
-                            bTopPage = True
+                            bFound = True
                             Exit For
                         End If
 
                     Next
 
-                    If bTopPage Then Exit For
+                    If bFound Then Exit For
                 End If
             Next
 
             ' A group that was placed but has gpEnabled other than E_TF_FLAG._TRUE keeps its table entry, but no
             ' group data is written for it.
-            If bTopPage AndAlso tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).gpEnabled = E_TF_FLAG._TRUE Then
+            If bFound AndAlso tMyInfo.tDest(eSimuke).tUpdate.tCS_GPCH(bpIndex).gpEnabled = E_TF_FLAG._TRUE Then
                 Call setCustomGroupData(eSimuke, eIndex, bpIndex, tPushPlan(iBandIndex).tGp(iGpIndex), tBaseBand(iBandIndex).topFreq)
             End If
 

@@ -19,7 +19,7 @@ Partial Module Mod_Top
         Dim band_specific_pos As Byte
         Dim num_band_block_event_blocks As Byte
 
-        Dim band_specific_length As Byte
+        Dim band_specific_page_offset As Byte
 
 
         num_of_leader = tDstEep(curBandBlockTopPage).data(0)
@@ -38,9 +38,9 @@ Partial Module Mod_Top
 
         ' The position byte sits 13 + events bytes into the band-specific data and may fall on a
         ' later 32-byte page. With 25 events the offset 38 lands on the next page at byte 6.
-        band_specific_length = (13 + num_of_band_events) \ 32
+        band_specific_page_offset = (13 + num_of_band_events) \ 32
         band_specific_pos = tDstEep( _
-                          top_page_of_band_specific_data + band_specific_length).data( _
+                          top_page_of_band_specific_data + band_specific_page_offset).data( _
                                         (13 + num_of_band_events) Mod 32)
 
         num_band_block_event_blocks = tDstEep( _
@@ -389,8 +389,8 @@ ERR_:
         Dim eepromKind As Integer
         Dim i As Integer
 
-        Dim TypeName As String
-        Dim COMName As String
+        Dim strMessage As String
+        Dim strCount As String
         Dim strDevice As String
 
         Dim portNum As Integer
@@ -457,13 +457,13 @@ ERR_:
                 '-----リード-----
                 tProgress.currentNum = 0
                 '「Now reading custom setting... （\ReceivingDataBackup-Custom setting.vb, #40）」
-                TypeName = FROM_LANGUAGE("Now reading custom setting.... ") & vbNewLine
+                strMessage = FROM_LANGUAGE("Now reading custom setting.... ") & vbNewLine
                 '「( 1 / 1 )」
-                COMName = "( " & targetNum.ToString("D") & " / " & targetNum.ToString("D") & " )" & vbCrLf
+                strCount = "( " & targetNum.ToString("D") & " / " & targetNum.ToString("D") & " )" & vbCrLf
                 strDevice = tMyInfo.tComUSB(indexCOM).strModelKind & "(" & _
                             tMyInfo.tComUSB(indexCOM).strCOMName & ")"
 
-                ControlLabel_ProgressBar(TypeName & COMName & strDevice)
+                ControlLabel_ProgressBar(strMessage & strCount & strDevice)
 
                 If OpenComPort(tMyInfo.tComUSB(indexCOM).strCOMName) = True Then
 
@@ -536,13 +536,13 @@ ERR_:
                 '-----リード-----
                 tProgress.currentNum = 0
                 '「Now reading custom setting... （\ReceivingDataBackup-Custom setting.vb, #40）」
-                TypeName = FROM_LANGUAGE("Now reading custom setting.... ") & vbNewLine
+                strMessage = FROM_LANGUAGE("Now reading custom setting.... ") & vbNewLine
                 '「( 1 / 1 )」
-                COMName = "( " & targetNum.ToString("D") & " / " & targetNum.ToString("D") & " )" & vbCrLf
+                strCount = "( " & targetNum.ToString("D") & " / " & targetNum.ToString("D") & " )" & vbCrLf
                 strDevice = tMyInfo.tComEther(indexCOM).strModelKind & "(" & _
                             tMyInfo.tComEther(indexCOM).strIP & ")"
 
-                ControlLabel_ProgressBar(TypeName & COMName & strDevice)
+                ControlLabel_ProgressBar(strMessage & strCount & strDevice)
 
 
                 'ポートを用意する
@@ -687,16 +687,16 @@ ERR_:
                                                 ByRef pCustomFlag() As Byte _
                                           )
         Dim i As Integer
-        Dim bolX As Byte
+        Dim bytBandBlockNum As Byte
 
         ' Page 0 byte 0 holds the number of band blocks, followed by their start addresses, low
         ' byte first.
-        bolX = EepromData_Read(0).data(0)
+        bytBandBlockNum = EepromData_Read(0).data(0)
 
         'ポインタにBRACNH BandBlock1*BandBlock2*BandBlock3*3の数
         'つまり、フラグが存在している数をBRACNHFULLから読んで
         'それをpCustomFlag配列に入っている数 = 現在有効なBRACNH数と一致させる
-        ReDim pCustomFlag(bolX - 1)
+        ReDim pCustomFlag(bytBandBlockNum - 1)
 
         Dim usAddress As UShort
         Dim BandBlockTopPage As Integer
