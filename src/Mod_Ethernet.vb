@@ -127,13 +127,13 @@ Module Mod_Ethernet
             End Try
         End With
         If sndError = True Then
-            ' Pumps messages until the UDP_BC_SND timer reaches 5. Replies are gathered by the
+            ' Pumps messages until the UDP_BC_SND timer reaches UDP_BROADCAST_SEND_500MSEC. Replies are gathered by the
             ' callback meanwhile, and a timeout is the normal end of a scan.
             Do
                 My.Application.DoEvents()
                 Select Case rcvState
                     Case 0
-                        If (GetTimer(E_TIMER_ID.UDP_BC_SND) >= 5) Then
+                        If (GetTimer(E_TIMER_ID.UDP_BC_SND) >= UDP_BROADCAST_SEND_500MSEC) Then
                             StopTimer(E_TIMER_ID.UDP_BC_SND)
                             sndError = True
                             Exit Do
@@ -149,7 +149,7 @@ Module Mod_Ethernet
                             End Try
                         End With
                     Case 1
-                        If (GetTimer(E_TIMER_ID.UDP_BC_SND) >= 5) Then
+                        If (GetTimer(E_TIMER_ID.UDP_BC_SND) >= UDP_BROADCAST_SEND_500MSEC) Then
                             StopTimer(E_TIMER_ID.UDP_BC_SND)
                             sndError = True
                             Exit Do
@@ -191,9 +191,9 @@ Module Mod_Ethernet
                 UdpRcvData(cntId) = rData(cntId)
             Next cntId
 
-            If UdpRcvData(3) = &H41 Then
+            If UdpRcvData(3) = CMD_ACK Then
                 Select Case UdpRcvData(4)
-                    Case &HA                                        'Get IP Address Response
+                    Case CMD_DETECT_DEVICE                                        'Get IP Address Response
 
                         lenData = CType(UdpRcvData(5) * 256, UInt16) + CType(UdpRcvData(6), UInt16)
                         ' lenData is the big-endian length in bytes 5 and 6. The IP takes four
@@ -259,7 +259,7 @@ Module Mod_Ethernet
         For cntId = 0 To UBound(rData)
             UdpRcvData(cntId) = rData(cntId)
         Next cntId
-        UdpRcvState = 0
+        UdpRcvState = UDP_UNI_RCV_IDLE
 
     End Sub
 
@@ -298,7 +298,7 @@ Module Mod_Ethernet
                         .Connect(ipAdr, intPort)
                         Exit Do
                     Else
-                        If cnt >= 5 Then
+                        If cnt >= MAX_CONNECT_CNT Then
                             GoTo RET_ERR
                         End If
                         cnt = cnt + 1
@@ -348,8 +348,8 @@ RET_ERR:
         Dim totalReadSize As Integer = 0
         Dim headReadSize As Integer = 0
         ' A read or write stalled for 10 seconds throws and the call returns False.
-        objTcpClient.SendTimeout = 10000
-        objTcpClient.ReceiveTimeout = 10000
+        objTcpClient.SendTimeout = TCP_SEND_TIMEOUT
+        objTcpClient.ReceiveTimeout = TCP_RCV_TIMEOUT
         With objTcpClient
             Try
                 objNetStream = .GetStream()
@@ -611,7 +611,7 @@ RET_ERR:
         ' The destination code table depends on the configured location. An unlisted code, or one
         ' in the empty cases, leaves strDest, simukeIndex and destCode as they were.
         Select Case IniFileData.location
-            Case 1
+            Case E_LOCATION.JAPAN
                 Select Case bDest
                     Case 101
                         ptComEther.strDest = "WL"
@@ -643,17 +643,17 @@ RET_ERR:
                         ptComEther.destCode = bDest
                 End Select
 
-            Case 2
+            Case E_LOCATION.USA
                 Select Case bDest
-                    Case 29
+                    Case E_DIR_MODULE.WL_SIMU
                         ptComEther.strDest = "U1424"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
-                    Case 23
+                    Case E_DIR_MODULE.WM_SIMU
                         ptComEther.strDest = "U3040"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
-                    Case 24
+                    Case E_DIR_MODULE.WH_SIMU
                         ptComEther.strDest = "U4250"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
@@ -661,21 +661,21 @@ RET_ERR:
 
                 End Select
 
-            Case 3
+            Case E_LOCATION.EUROPE
                 Select Case bDest
-                    Case 44
+                    Case E_DIR_MODULE.WL_CE
                         ptComEther.strDest = "CE3338"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
-                    Case 40
+                    Case E_DIR_MODULE.WM_CE
                         ptComEther.strDest = "CE4248"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
-                    Case 48
+                    Case E_DIR_MODULE.WH_CE
                         ptComEther.strDest = "CE5157"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
-                    Case 36
+                    Case E_DIR_MODULE.JAB_CE
                         ptComEther.strDest = "CE6267"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
@@ -683,10 +683,10 @@ RET_ERR:
 
                 End Select
 
-            Case 4
+            Case E_LOCATION.CHINA
 
                 Select Case bDest
-                    Case 132
+                    Case E_DIR_MODULE.WL_CHASER
                         ptComEther.strDest = "CN2935"
                         ptComEther.simukeIndex = GetSimukeIndexFromStrDest(ptComEther.strDest)
                         ptComEther.destCode = bDest
@@ -697,18 +697,18 @@ RET_ERR:
         ' Model codes must stay in step with GetModelTypeIndexFromByteCode. Any other code leaves
         ' both model fields as they were.
         Select Case bModel
-            Case 1
+            Case MODEL_CODE_DWR_R01D
                 ptComEther.modelTypeIndex = E_MODEL_TYPE_INDEX.DWR_R01D
-                ptComEther.strModelKind = ModelKindNameTable(13)
-            Case 3
+                ptComEther.strModelKind = ModelKindNameTable(E_MODEL_TYPE_INDEX.DWR_R01D)
+            Case MODEL_CODE_DWR_R02D
                 ptComEther.modelTypeIndex = E_MODEL_TYPE_INDEX.DWR_R02D
-                ptComEther.strModelKind = ModelKindNameTable(14)
-            Case 4
+                ptComEther.strModelKind = ModelKindNameTable(E_MODEL_TYPE_INDEX.DWR_R02D)
+            Case MODEL_CODE_DWR_R02DN
                 ptComEther.modelTypeIndex = E_MODEL_TYPE_INDEX.DWR_R02DN
-                ptComEther.strModelKind = ModelKindNameTable(15)
-            Case 5
+                ptComEther.strModelKind = ModelKindNameTable(E_MODEL_TYPE_INDEX.DWR_R02DN)
+            Case MODEL_CODE_DWR_P01DN
                 ptComEther.modelTypeIndex = E_MODEL_TYPE_INDEX.DWR_P01DN_ETHER
-                ptComEther.strModelKind = ModelKindNameTable(16)
+                ptComEther.strModelKind = ModelKindNameTable(E_MODEL_TYPE_INDEX.DWR_P01DN_ETHER)
         End Select
         ' ipAdr must be set before this call. Nothing gives an empty string.
         ptComEther.strIP = GetStringIpAddressFromIpAddress(ptComEther.ipAdr)
@@ -718,13 +718,13 @@ RET_ERR:
         Dim model As Mod_Top.E_MODEL_TYPE_INDEX = 0
 
         Select Case bModel
-            Case 1
+            Case MODEL_CODE_DWR_R01D
                 model = E_MODEL_TYPE_INDEX.DWR_R01D
-            Case 3
+            Case MODEL_CODE_DWR_R02D
                 model = E_MODEL_TYPE_INDEX.DWR_R02D
-            Case 4
+            Case MODEL_CODE_DWR_R02DN
                 model = E_MODEL_TYPE_INDEX.DWR_R02DN
-            Case 5
+            Case MODEL_CODE_DWR_P01DN
                 model = E_MODEL_TYPE_INDEX.DWR_P01DN_ETHER
         End Select
         ' Unknown codes return the enum value 0.
