@@ -203,7 +203,7 @@ Module Mod_Ethernet
                         If CInt(lenData) + 8 > UBound(rData) OrElse lenData < 4 Then
                             Exit Select
                         End If
-                        chkID = CType(CType(UdpRcvData(lenData + 7) * 256, UInt16) + CType(UdpRcvData(lenData + 8), UInt16), UInt16)
+                        chkID = CType(UdpRcvData(lenData + 7) * 256, UInt16) + CType(UdpRcvData(lenData + 8), UInt16)
                         chkSum = CalcCheckSum_Ether(UdpRcvData, 0, 7 + lenData)
 
                         If chkID = chkSum Then
@@ -265,8 +265,6 @@ Module Mod_Ethernet
 
     Public Function TrimStrIp(ByVal strIP As String) As String
         Dim IP1, IP2, IP3, IP4 As String
-        Dim retIP As String
-        retIP = ""
         IP1 = Mid(strIP, 1, 3)
         IP2 = Mid(strIP, 5, 3)
         IP3 = Mid(strIP, 9, 3)
@@ -275,8 +273,7 @@ Module Mod_Ethernet
         IP2 = CStr(CInt(IP2))
         IP3 = CStr(CInt(IP3))
         IP4 = CStr(CInt(IP4))
-        retIP = IP1 & "." & IP2 & "." & IP3 & "." & IP4
-        TrimStrIp = retIP
+        TrimStrIp = IP1 & "." & IP2 & "." & IP3 & "." & IP4
     End Function
 
 
