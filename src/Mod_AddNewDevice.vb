@@ -169,21 +169,21 @@ ErrorHandler:
             'Iniファイルのデータを画面表示するテキストに変換する。
             For p = 0 To UBound(IniFileData.addReceiverKind)
                 Select Case addLocation
-                    Case 1
+                    Case E_LOCATION.JAPAN
                         ' Location 1 hides DWR-R02D and locations 2 to 4 hide DWR-R02DN. Any other
                         ' location adds nothing.
                         If IniFileData.addReceiverKind(p) <> "DWR-R02D" Then
                             .Cmb_ReceiverType.Items.Add(IniFileData.addReceiverKind(p))
                         End If
-                    Case 2
+                    Case E_LOCATION.USA
                         If IniFileData.addReceiverKind(p) <> "DWR-R02DN" Then
                             .Cmb_ReceiverType.Items.Add(IniFileData.addReceiverKind(p))
                         End If
-                    Case 3
+                    Case E_LOCATION.EUROPE
                         If IniFileData.addReceiverKind(p) <> "DWR-R02DN" Then
                             .Cmb_ReceiverType.Items.Add(IniFileData.addReceiverKind(p))
                         End If
-                    Case 4
+                    Case E_LOCATION.CHINA
                         If IniFileData.addReceiverKind(p) <> "DWR-R02DN" Then
                             .Cmb_ReceiverType.Items.Add(IniFileData.addReceiverKind(p))
                         End If
@@ -257,7 +257,7 @@ ErrorHandler:
             ' AndAlso stops at the first failed step, so each command only runs after the steps
             ' before it have succeeded.
             If (CmdUdpConnectionRequest(ipAdr, 1, RcvData_Ether) = True) AndAlso
-               (ConnectTarget(ipAdr, 51000) = True) AndAlso
+               (ConnectTarget(ipAdr, TCP_APL_DEST_PORT) = True) AndAlso
                (CmdDestinationCode(0, byDestinationCode) = True) AndAlso
                (Check_Destination_Ether(byDestinationCode) = True) AndAlso
                (CmdModelCode(0, byModelCode) = True) Then

@@ -427,7 +427,7 @@ errGetDestination:
 
                 ' Only rData(0) decides the destination, and only against the codes of the region
                 ' set in the ini file. A code from another region's list returns False.
-                Case 1
+                Case E_LOCATION.JAPAN
                     '=== J Destination ?
                     Select Case rData(0)
 
@@ -465,7 +465,7 @@ errGetDestination:
                     End Select 'rData(0)
 
 
-                Case 2
+                Case E_LOCATION.USA
                     '=== US Destination ?
                     Select Case rData(0)
 
@@ -485,7 +485,7 @@ errGetDestination:
                             CheckDestination = False
                     End Select
 
-                Case 3
+                Case E_LOCATION.EUROPE
                     '=== CE Destination ?
                     Select Case rData(0)
 
@@ -509,7 +509,7 @@ errGetDestination:
                             CheckDestination = False
                     End Select
 
-                Case 4
+                Case E_LOCATION.CHINA
 
                     '=== CN Destination ?
                     Select Case rData(0)
