@@ -135,10 +135,10 @@ L_EXIT_FAILURE:
 			' Verification compares by index, so it assumes tEep(i) was written to the same
 			' address.
 			Select Case tEep.Length
-				Case 112, 240
-					rtEep(i).PageStartAddress = 512 + (32 * i)
-				Case 976
-					rtEep(i).PageStartAddress = 1536 + (32 * i)
+				Case V1_TX_EEPROM_WRITE_SIZE, V2_TX_EEPROM_WRITE_SIZE
+					rtEep(i).PageStartAddress = EEP_CNT_PAGE_NUM_0512 + (EEPROM_PAGE_SIZE * i)
+				Case V3_TX_EEPROM_WRITE_SIZE
+					rtEep(i).PageStartAddress = EEP_CNT_PAGE_NUM_1536 + (EEPROM_PAGE_SIZE * i)
 			End Select
 		Next
 
@@ -316,7 +316,7 @@ L_EXIT_FAILURE:
 
 			' Compares all 32 bytes of each page by index. tRead must have at least as many pages
 			' as tWrite, or the error handler returns False.
-			For x = 0 To 31
+			For x = 0 To EEPROM_PAGE_SIZE - 1
 				My.Application.DoEvents()
 				If tWrite(i).data(x) <> tRead(i).data(x) Then
 					GoTo L_EXIT_FAILURE
@@ -356,11 +356,11 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSND(0) = &H1
+		pSND(0) = PACKET_KIND
 		'  パケットシーケンス番号(v1.305)
 		pSND(1) = seqNo
 		'  PKTCH
-		pSND(2) = 0
+		pSND(2) = PACKET_CH
 		'  R/W
 		pSND(3) = rw
 		'  コマンドコード
@@ -419,11 +419,11 @@ L_EXIT_FAILURE:
 
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSND(0) = &H1
+		pSND(0) = PACKET_KIND
 		'  パケットシーケンス番号(v1.305)
 		pSND(1) = seqNo
 		'  PKTCH
-		pSND(2) = 0
+		pSND(2) = PACKET_CH
 		'  R/W
 		pSND(3) = rw
 		'  コマンドコード
@@ -445,7 +445,7 @@ L_EXIT_FAILURE:
 			'  レスポンス待ち
 			Do
 				Select Case UdpRcvState
-					Case 1
+					Case UDP_UNI_PEND_RCV
 						My.Application.DoEvents()
 						' Only the waiting state checks the timer. The reply is given up once the
 						' WAIT_FOR_ETHER timer reaches 3.
@@ -453,11 +453,11 @@ L_EXIT_FAILURE:
 							pE = False
 							GoTo L_EXIT_SUCCESS
 						End If
-					Case 0
+					Case UDP_UNI_RCV_IDLE
 						' &H41 is CMD_ACK. The loop copies UBound(pDataDetail) + 1 bytes from byte
 						' 7, so the caller sizes the array to the reply it expects. Any other reply
 						' (a NAK) fails the request.
-						If UdpRcvData(3) = &H41 Then
+						If UdpRcvData(3) = CMD_ACK Then
 							For pPos = 0 To UBound(pDataDetail)
 								pDataDetail(pPos) = UdpRcvData(7 + pPos)
 							Next
@@ -514,11 +514,11 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSndPacket(0) = &H1
+		pSndPacket(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSndPacket(1) = seqNo
 		'  PKTCH
-		pSndPacket(2) = 0
+		pSndPacket(2) = PACKET_CH
 		'  R/W
 		pSndPacket(3) = rw
 		'  コマンドコード
@@ -578,11 +578,11 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSND(0) = &H1
+		pSND(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSND(1) = seqNo
 		'  PKTCH
-		pSND(2) = 0
+		pSND(2) = PACKET_CH
 		'  R/W
 		pSND(3) = rw
 		'  コマンドコード
@@ -640,11 +640,11 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSndPacket(0) = &H1
+		pSndPacket(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSndPacket(1) = seqNo
 		'  PKTCH
-		pSndPacket(2) = 0
+		pSndPacket(2) = PACKET_CH
 		'  R/W
 		pSndPacket(3) = rw
 		'  コマンドコード
@@ -703,7 +703,7 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSND(0) = &H1
+		pSND(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSND(1) = seqNo
 		'  データ長
@@ -720,10 +720,10 @@ L_EXIT_FAILURE:
 		pSND(7) = pStartAdr Mod 256
 		' <<<<<<<<<<<<<<<<<< v1.305 変更終了 <<<<<<<<<<<<<<<<<<<<<<<
 
-		If KibanType = 0 Then '1.116 MOD
+		If KibanType = KIBAN_GENRI Then '1.116 MOD
 			' UC01の場合アドレスが4000を超える場合は実行しない
 			If pStartAdr >= &H4000& Then
-				' For KibanType 0, pages at 16384 and above report success without any exchange
+				' For KibanType KIBAN_GENRI, pages at 16384 and above report success without any exchange
 				' and leave the page data untouched. With 976 pages that is index 464 onward.
 				' seqNo is not advanced for them.
 				Return True	'4000を超えるアドレスは実行しない
@@ -736,7 +736,7 @@ L_EXIT_FAILURE:
 			If pRET(6) <> CMD_ACK Then Return False
 			' Boot-format replies carry ACK at byte 6, while application replies carry it at byte
 			' 3. The 32 page bytes follow from byte 7.
-			For pI = 0 To 31
+			For pI = 0 To EEPROM_PAGE_SIZE - 1
 				ptEep.data(pI) = pRET(7 + pI)
 			Next
 
@@ -776,7 +776,7 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSND(0) = &H1
+		pSND(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSND(1) = seqNo
 		'  データ長
@@ -791,13 +791,13 @@ L_EXIT_FAILURE:
 		'  Start-address
 		pSND(6) = pStartAdr \ 256
 		pSND(7) = pStartAdr Mod 256
-		For pI = 0 To 31
+		For pI = 0 To EEPROM_PAGE_SIZE - 1
 			pSND(8 + pI) = tEep.data(pI)
 		Next
 		' <<<<<<<<<<<<<<<<<< v1.305 変更終了 <<<<<<<<<<<<<<<<<<<<<<<
 
 
-		If KibanType = 0 Then '1.116 MOD
+		If KibanType = KIBAN_GENRI Then '1.116 MOD
 			' UC01の場合アドレスが4000を超える場合は実行しない
 			If pStartAdr >= &H4000& Then
 				' Same 16384 cutoff as the read: the page is not sent but counts as written.
@@ -839,7 +839,7 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSndPacket(0) = &H1
+		pSndPacket(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSndPacket(1) = seqNo
 		'  データ長
@@ -890,7 +890,7 @@ L_EXIT_FAILURE:
 		' パケットにパック
 		' >>>>>>>>>>>>>>>>>> v1.305 変更開始 >>>>>>>>>>>>>>>>>>>>>>>
 		'  種別（ 1:TM1627とのやりとり ）
-		pSndPacket(0) = &H1
+		pSndPacket(0) = PACKET_KIND
 		'  パケットシーケンス番号
 		pSndPacket(1) = seqNo
 		'  データ長
