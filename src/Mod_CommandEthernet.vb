@@ -105,7 +105,7 @@ Module Mod_CommandEthernet
 		Next
 
 		'--- バックアップ
-		numVal = (65536 - numVal) And 65535 And &HFFFF&
+		numVal = (65536 - numVal) And 65535
 		Return numVal
 
 L_EXIT_FAILURE:
@@ -187,8 +187,6 @@ L_EXIT_FAILURE:
 	Private Function writeChPlan_Ether(ByVal tEep() As T_EEPROM_DATA) As Boolean
 		On Error GoTo L_EXIT_FAILURE
 
-		Dim pWriteOffset As Integer
-
 		Dim i As Integer
 
 		For i = 0 To UBound(tEep)
@@ -198,8 +196,7 @@ L_EXIT_FAILURE:
 			My.Application.DoEvents()
 
 			''プログレスバーを制御
-			pWriteOffset = GetProgessValue(E_SUB_PROGRESS.OPE_WRITE, i, UBound(tEep))
-			ControlProgressValue(pWriteOffset)
+			ControlProgressValue(GetProgessValue(E_SUB_PROGRESS.OPE_WRITE, i, UBound(tEep)))
 
 			' Stops at the first page that fails. Pages already sent stay written.
 			If Not CmdTestWriteRxEepromPage(tEep(i)) Then
@@ -217,8 +214,6 @@ L_EXIT_FAILURE:
 
 		On Error GoTo L_EXIT_FAILURE
 
-		Dim pWriteOffset As Integer
-
 		Dim i As Integer
 
 		For i = 0 To UBound(ptEep)
@@ -226,8 +221,7 @@ L_EXIT_FAILURE:
 			My.Application.DoEvents()
 
 			''プログレスバーを制御
-			pWriteOffset = GetProgessValue(E_SUB_PROGRESS.OPE_READ, i, UBound(ptEep))
-			ControlProgressValue(pWriteOffset)
+			ControlProgressValue(GetProgessValue(E_SUB_PROGRESS.OPE_READ, i, UBound(ptEep)))
 
 			If Not CmdTestReadRxEepromPage(ptEep(i)) Then
 				GoTo L_EXIT_FAILURE
