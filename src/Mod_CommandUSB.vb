@@ -90,12 +90,12 @@ Module Mod_CommandUSB
                  Mod_Top.E_MODEL_TYPE_INDEX.DWM_02N, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWR_P01DN_USB, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWM_03N
-                sendData(4) = &H9 '&H9 = READ_DWT_EEPROM
+                sendData(4) = CMD_TX_READ_EEPROM_PAGE '&H9 = READ_DWT_EEPROM
             Case Mod_Top.E_MODEL_TYPE_INDEX.DWR_S01D, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWR_S02D, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWR_S02DN
                 'receive RX
-                sendData(4) = &H1D '&H1D = READ_DWR_EEPROM
+                sendData(4) = CMD_RX1_READ_EEPROM_PAGE '&H1D = READ_DWR_EEPROM
             Case Else
                 received = False
                 GoTo END_FUNC
@@ -163,11 +163,11 @@ END_FUNC:
                  Mod_Top.E_MODEL_TYPE_INDEX.DWM_02N, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWR_P01DN_USB, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWM_03N
-                sendData(4) = &H9 '&H9 = READ_DWT_EEPROM
+                sendData(4) = CMD_TX_READ_EEPROM_PAGE '&H9 = READ_DWT_EEPROM
             Case Mod_Top.E_MODEL_TYPE_INDEX.DWR_S01D, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWR_S02D, _
                  Mod_Top.E_MODEL_TYPE_INDEX.DWR_S02DN
-                sendData(4) = &H1D '&H1D = READ_DWR_EEPROM
+                sendData(4) = CMD_RX1_READ_EEPROM_PAGE '&H1D = READ_DWR_EEPROM
             Case Else
                 Return False
         End Select
@@ -907,10 +907,10 @@ ErrFunc:
         eepSize = CInt(pReadEep.Length)
 
         ' Set page start address.
-        If eepSize = 112 OrElse eepSize = 240 Then
-            startAddress = &H200 + (index * MAX_TX_EEPROM_PAGE)
-        ElseIf eepSize = 976 Then
-            startAddress = &H600 + (index * MAX_TX_EEPROM_PAGE)
+        If eepSize = V1_TX_EEPROM_WRITE_SIZE OrElse eepSize = V2_TX_EEPROM_WRITE_SIZE Then
+            startAddress = EEP_CNT_PAGE_NUM_0512 + (index * MAX_TX_EEPROM_PAGE)
+        ElseIf eepSize = V3_TX_EEPROM_WRITE_SIZE Then
+            startAddress = EEP_CNT_PAGE_NUM_1536 + (index * MAX_TX_EEPROM_PAGE)
         End If
 
         ' sendData Initialize.
