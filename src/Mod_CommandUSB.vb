@@ -904,7 +904,7 @@ ErrFunc:
         ' Page addresses come from the array length, not from PageStartAddress. 112 or 240 pages
         ' start at &H200, 976 pages start at &H600, and any other length leaves the address at 0.
         ' Pages are 32 bytes apart, so page 3 of a 240-page plan is &H200 + 3 * 32 = &H260.
-        eepSize = CInt(pReadEep.Length)
+        eepSize = pReadEep.Length
 
         ' Set page start address.
         If eepSize = V1_TX_EEPROM_WRITE_SIZE OrElse eepSize = V2_TX_EEPROM_WRITE_SIZE Then
