@@ -1,9 +1,9 @@
 Public Class Form_Preconfirm
 
     Private Sub Form_Preconfirm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
-        'Set Event_ID 2, If operator close preconfirm window with X
-        If PreConfirmEvent = 0 Then
-            PreConfirmEvent = 2
+        'Set Event_ID EVT_PRECONFIRM_NO, If operator close preconfirm window with X
+        If PreConfirmEvent = EVT_PRECONFIRM_NONE Then
+            PreConfirmEvent = EVT_PRECONFIRM_NO
         End If
     End Sub
 

@@ -19,7 +19,7 @@ Module Mod_Preconfirm
             strLbl = "MELMELOR Custom Setting Tool cannot write"
             ' The number in this text is always 12; each device's own limit is shown in the group
             ' column.
-            strLbl = strLbl & " " & 12 & " "
+            strLbl = strLbl & " " & CUSTOM_GP_NUM & " "
             strLbl = strLbl & "custom groups to the following models."
             strLbl = strLbl & "Do you want to continue?"
             .Lbl_Preconfirm.Text = strLbl
@@ -52,12 +52,12 @@ ERR_HANDLE:
     End Sub
 
     Public Sub Click_Btn_Yes_Job()
-        ' 1 means continue writing, 2 means stop.
-        PreConfirmEvent = 1
+        ' EVT_PRECONFIRM_YES means continue writing, EVT_PRECONFIRM_NO means stop.
+        PreConfirmEvent = EVT_PRECONFIRM_YES
     End Sub
 
     Public Sub Click_Btn_No_Job()
-        PreConfirmEvent = 2
+        PreConfirmEvent = EVT_PRECONFIRM_NO
     End Sub
 
     ''' <summary>
