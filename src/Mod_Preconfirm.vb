@@ -73,12 +73,12 @@ ERR_HANDLE:
                     )
         '=== Declare ===
         Dim NG_EN As Boolean
-        Dim maxCueNum As Integer
+        Dim enabledGpNum As Integer
         Dim i As Integer
 
         '=== Initialize ===
         NG_EN = False
-        maxCueNum = 0
+        enabledGpNum = 0
         ' Cleared so no entries from an earlier check remain; it stays Nothing when every target
         ' fits.
         tPreConfirm = Nothing
@@ -87,21 +87,21 @@ ERR_HANDLE:
         ' all check
         If (wr_Usb IsNot Nothing) Then
             For i = 0 To UBound(wr_Usb)
-                If (CheckCustomGroupNumAbleToWrite(wr_Usb(i), maxCueNum) = False) Then
+                If (CheckCustomGroupNumAbleToWrite(wr_Usb(i), enabledGpNum) = False) Then
                     NG_EN = True
 
                     If (tPreConfirm Is Nothing) Then
                         ReDim tPreConfirm(0)
                         tPreConfirm(0).strModel = tMyInfo.tComUSB(use_Usb(i)).strModelKind & "(" & tMyInfo.tComUSB(use_Usb(i)).strCOMName & ")"
-                        ' The group text uses maxCueNum as it stands after the check. D2 pads to
+                        ' The group text uses enabledGpNum as it stands after the check. D2 pads to
                         ' two digits, so 6 gives "6(C01 - C06)" and 12 gives "12(C01 - C12)".
-                        tPreConfirm(0).strGroup = maxCueNum & "(C01 - C" & maxCueNum.ToString("D2") & ")"
+                        tPreConfirm(0).strGroup = enabledGpNum & "(C01 - C" & enabledGpNum.ToString("D2") & ")"
                     Else
                         ' Grows by one, keeping the earlier entries; the new last slot is then
                         ' filled.
                         ReDim Preserve tPreConfirm(UBound(tPreConfirm) + 1)
                         tPreConfirm(UBound(tPreConfirm)).strModel = tMyInfo.tComUSB(use_Usb(i)).strModelKind & "(" & tMyInfo.tComUSB(use_Usb(i)).strCOMName & ")"
-                        tPreConfirm(UBound(tPreConfirm)).strGroup = maxCueNum & "(C01 - C" & maxCueNum.ToString("D2") & ")"
+                        tPreConfirm(UBound(tPreConfirm)).strGroup = enabledGpNum & "(C01 - C" & enabledGpNum.ToString("D2") & ")"
                     End If
                 End If
             Next i
@@ -109,17 +109,17 @@ ERR_HANDLE:
 
         If (wr_Ether IsNot Nothing) Then
             For i = 0 To UBound(wr_Ether)
-                If (CheckCustomGroupNumAbleToWrite(wr_Ether(i), maxCueNum) = False) Then
+                If (CheckCustomGroupNumAbleToWrite(wr_Ether(i), enabledGpNum) = False) Then
                     NG_EN = True
 
                     If (tPreConfirm Is Nothing) Then
                         ReDim tPreConfirm(0)
                         tPreConfirm(0).strModel = tMyInfo.tComEther(use_Ether(i)).strModelKind & "(" & tMyInfo.tComEther(use_Ether(i)).strIP & ")"
-                        tPreConfirm(0).strGroup = maxCueNum & "(C01 - C" & maxCueNum.ToString("D2") & ")"
+                        tPreConfirm(0).strGroup = enabledGpNum & "(C01 - C" & enabledGpNum.ToString("D2") & ")"
                     Else
                         ReDim Preserve tPreConfirm(UBound(tPreConfirm) + 1)
                         tPreConfirm(UBound(tPreConfirm)).strModel = tMyInfo.tComEther(use_Ether(i)).strModelKind & "(" & tMyInfo.tComEther(use_Ether(i)).strIP & ")"
-                        tPreConfirm(UBound(tPreConfirm)).strGroup = maxCueNum & "(C01 - C" & maxCueNum.ToString("D2") & ")"
+                        tPreConfirm(UBound(tPreConfirm)).strGroup = enabledGpNum & "(C01 - C" & enabledGpNum.ToString("D2") & ")"
                     End If
                 End If
             Next i
