@@ -64,8 +64,8 @@ Module Mod_ProgressBar
         With Form_ProgressBar
             Select Case ProgressEvent
                 'Read Channel Plan
-                Case 1
-                    ProgressEvent = 0
+                Case EVT_PROGRESS_CH_PLAN_READ
+                    ProgressEvent = EVT_PROGRESS_NONE
                     Call ControlProgressStyle(E_PROGRESS_STYLE.BLOCKS)
                     Call ControlTitle_ProgressBar("Read channel plan")
                     Call ControlLabel_ProgressBar("Now loading ...")
@@ -82,8 +82,8 @@ Module Mod_ProgressBar
                     .Close()
 
                 'Read
-                Case 2
-                    ProgressEvent = 0
+                Case EVT_PROGRESS_MODEL_PROPERTY
+                    ProgressEvent = EVT_PROGRESS_NONE
                     Call ControlProgressStyle(E_PROGRESS_STYLE.BLOCKS)
                     Call ControlTitle_ProgressBar("Read property")
                     Call ControlLabel_ProgressBar("Now reading ...")
@@ -106,8 +106,8 @@ Module Mod_ProgressBar
                                         Form_CustomSettingManyBandBlock.Visible = False
                                         Form_CustomSettingManyBandBlock.ShowDialog()
                                     Case Else
-                                        CustomSettingEvent = 3
-                                        CustomGP_DispState = 3
+                                        CustomSettingEvent = EVT_CUSTOM_SETTING_MODEL_READ
+                                        CustomGP_DispState = STS_DISP_CG_SETTING_MODEL_READ
                                         tMyInfo.tModelSetting.selectedIndex = tMyInfo.tModelProperty.simukeIndex
                                         Form_CustomSetting.Visible = False
                                         Form_CustomSetting.ShowDialog()
@@ -124,7 +124,7 @@ Module Mod_ProgressBar
                     Else
                         ' ResultEvent tells Form_Result which job failed: 1 erase, 2 write, 3
                         ' read, 4 search, 5 add device.
-                        ResultEvent = 3
+                        ResultEvent = EVT_RESULT_READ
                         .Visible = False
                         .TopMost = False
                         ' Error bits are collected from all results, counted as distinct kinds,
@@ -138,8 +138,8 @@ Module Mod_ProgressBar
                     End If
 
                 'search
-                Case 3
-                    ProgressEvent = 0
+                Case EVT_PROGRESS_SEARCH
+                    ProgressEvent = EVT_PROGRESS_NONE
                     Call ControlProgressStyle(E_PROGRESS_STYLE.BLOCKS)
                     Call ControlTitle_ProgressBar("Search")
                     Call ControlLabel_ProgressBar("Now searching ...")
@@ -147,7 +147,7 @@ Module Mod_ProgressBar
                     If (Search_Job() = True) Then
                         Form_ProgressBar.TopMost = False
                     Else
-                        ResultEvent = 4
+                        ResultEvent = EVT_RESULT_SEARCH
                         .Visible = False
                         .TopMost = False
                         bytErrData = GetErrorData()
@@ -160,8 +160,8 @@ Module Mod_ProgressBar
                     .Close()
 
                 'Erase
-                Case 4
-                    ProgressEvent = 0
+                Case EVT_PROGRESS_ERASE
+                    ProgressEvent = EVT_PROGRESS_NONE
                     Call ControlProgressStyle(E_PROGRESS_STYLE.BLOCKS)
                     Call ControlTitle_ProgressBar("Erase")
                     Call ControlLabel_ProgressBar("Now erasing ...")
@@ -171,7 +171,7 @@ Module Mod_ProgressBar
                         .TopMost = False
                         Call SubMsg(E_MSG_INDEX.OK_ERASE, "", "Erase")
                     Else
-                        ResultEvent = 1
+                        ResultEvent = EVT_RESULT_ERASE
                         .Visible = False
                         .TopMost = False
                         bytErrData = GetErrorData()
@@ -183,8 +183,8 @@ Module Mod_ProgressBar
                     .Close()
 
                 'Write
-                Case 5
-                    ProgressEvent = 0
+                Case EVT_PROGRESS_WRITE
+                    ProgressEvent = EVT_PROGRESS_NONE
                     Call ControlProgressStyle(E_PROGRESS_STYLE.BLOCKS)
                     Call ControlTitle_ProgressBar("Write")
                     Call ControlLabel_ProgressBar("Now writing ...")
@@ -195,7 +195,7 @@ Module Mod_ProgressBar
                             .TopMost = False
                             Call SubMsg(E_MSG_INDEX.OK_WRITE, "", "Write")
                         Case E_WRITE_RET.NG
-                            ResultEvent = 2
+                            ResultEvent = EVT_RESULT_WRITE
                             .Visible = False
                             .TopMost = False
                             bytErrData = GetErrorData()
@@ -208,8 +208,8 @@ Module Mod_ProgressBar
                     End Select
                     .Close()
 
-                Case 6
-                    ProgressEvent = 0
+                Case EVT_PROGRESS_ADD_NEW_DEVICE
+                    ProgressEvent = EVT_PROGRESS_NONE
                     ' MARQUEE animates without needing a progress value.
                     Call ControlProgressStyle(E_PROGRESS_STYLE.MARQUEE)
                     Call ControlTitle_ProgressBar("Add a new device")
@@ -223,7 +223,7 @@ Module Mod_ProgressBar
                         ' Only ERR gets the error summary; any other failed result is reported as
                         ' the device not being detected.
                         If (tResult(0).result = E_ADD_NEW_DEVICE_RET.ERR) Then
-                            ResultEvent = 5
+                            ResultEvent = EVT_RESULT_ADD_DEVICE
                             .Visible = False
                             .TopMost = False
                             bytErrData = GetErrorData()
@@ -317,70 +317,70 @@ Module Mod_ProgressBar
             Case E_LOCATION.TWN_4LD
                 'Band A
                 Read_Resource(E_LDX_CH_PLAN_A, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(0).tBand_Group_Ch, eepData)
 
                 'Band B
                 Read_Resource(E_LDX_CH_PLAN_B, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(1).tBand_Group_Ch, eepData)
 
                 'Band C
                 Read_Resource(E_LDX_CH_PLAN_C, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(2).tBand_Group_Ch, eepData)
 
                 'Band D
                 Read_Resource(E_LDX_CH_PLAN_D, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(3).tBand_Group_Ch, eepData)
 
                 'Hoped EEPROM Page
                 Read_Resource(E_LDX_HOPED_EEP_PAGE_LOC_1_4, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(4).tBand_Group_Ch, eepData)
 
             Case E_LOCATION.KOR_2LD
                 'Band A
                 Read_Resource(E_LDX_CH_PLAN_A_LOC_5_6, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(0).tBand_Group_Ch, eepData)
 
                 'Band B
                 Read_Resource(E_LDX_CH_PLAN_B_LOC_5_6, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(1).tBand_Group_Ch, eepData)
 
                 'Hoped EEPROM Page
                 Read_Resource(E_LDX_HOPED_EEP_PAGE_LOC_5_6, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(2).tBand_Group_Ch, eepData)
 
             Case E_LOCATION.CHN_3LD
                 'Band A
                 Read_Resource(E_LDX_CH_PLAN_A_LOC_7_to_9, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(0).tBand_Group_Ch, eepData)
 
                 'Band B
                 Read_Resource(E_LDX_CH_PLAN_B_LOC_7_to_9, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(1).tBand_Group_Ch, eepData)
 
                 'Band C
                 Read_Resource(E_LDX_CH_PLAN_C_LOC_7_to_9, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(2).tBand_Group_Ch, eepData)
 
                 'Hoped EEPROM Page
                 Read_Resource(E_LDX_HOPED_EEP_PAGE_LOC_7_to_9, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(3).tBand_Group_Ch, eepData)
 
             Case E_LOCATION.EUR_1LD
                 'Band A
                 Read_Resource(E_LDX_CH_PLAN_A_LOC_10, strResource)
-                Conv_Str2EEPROM_Data(2, eepData, strResource)
+                Conv_Str2EEPROM_Data(EEPROM_SIZE_V2, eepData, strResource)
                 Make_Channel_Plan_Data(tMyInfo.tDest(0).tBand_Group_Ch, eepData)
 
             ' An unknown location loads no channel plan.
@@ -405,53 +405,53 @@ Module Mod_ProgressBar
                 ' 2 for TWN, 3 for KOR, 4 for CHN.
                 ReDim tMyInfo.eeprom_v1(Loc_CHPlanKind_V1_Table(ldIndex) - 1)
                 Call Read_Resource(E_LDX_WLAN_PARA_A_LOC_1_4, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Band c index3:Band D index4:Hoped Page Number
                 ' For example, 64 pages with the next band block starting at page 40 leaves 24
                 ' free.
                 tMyInfo.eeprom_v1(0).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
                 Call Read_Resource(E_LDX_WLAN_PARA_B_LOC_1_4, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Band c index3:Band D index4:Hoped Page Number
                 tMyInfo.eeprom_v1(1).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
             Case E_LOCATION.KOR_2LD
                 ReDim tMyInfo.eeprom_v1(Loc_CHPlanKind_V1_Table(ldIndex) - 1)
                 Call Read_Resource(E_LDX_WLAN_PARA_A_LOC_5_6, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Hoped Page Number
                 tMyInfo.eeprom_v1(0).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
                 Call Read_Resource(E_LDX_WLAN_PARA_B_LOC_5_6, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Hoped Page Number
                 tMyInfo.eeprom_v1(1).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
-                Call Read_Resource(10, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Read_Resource(TYPE_U4250_V1, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)
                 tMyInfo.eeprom_v1(2).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
             Case E_LOCATION.CHN_3LD
                 ReDim tMyInfo.eeprom_v1(Loc_CHPlanKind_V1_Table(ldIndex) - 1)
                 Call Read_Resource(E_LDX_WLAN_PARA_A_LOC_7_to_9, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Band c index3:Hoped Page Number
                 tMyInfo.eeprom_v1(0).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
                 Call Read_Resource(E_LDX_WLAN_PARA_B_LOC_7_to_9, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Band c index3:Hoped Page Number
                 tMyInfo.eeprom_v1(1).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
                 Call Read_Resource(E_LDX_WLAN_PARA_C_LOC_7_to_9, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)
                 tMyInfo.eeprom_v1(2).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
-                Call Read_Resource(14, strResource)
-                Call Conv_Str2EEPROM_Data(1, eepData, strResource)
+                Call Read_Resource(TYPE_CE6267_V1, strResource)
+                Call Conv_Str2EEPROM_Data(EEPROM_SIZE_V1, eepData, strResource)
                 topPageNum_NextBandBlock = GetNextBandBlockTopPage(0, eepData)   'index0:Band A index1:Band B index2:Band c index3:Hoped Page Number
                 tMyInfo.eeprom_v1(3).remainEepPageNum = eepData.Length - topPageNum_NextBandBlock
 
