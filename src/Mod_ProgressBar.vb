@@ -250,7 +250,6 @@ Module Mod_ProgressBar
     Public Function GetErrorData() As Byte
         Dim i As Integer = 0
         Dim bytRet As Byte = 0
-        With tResult
             For i = 0 To UBound(tResult)
                 Select Case tResult(i).result
                     Case E_READ_RET.OK_READ
@@ -267,7 +266,6 @@ Module Mod_ProgressBar
                         'Nothing
                 End Select
             Next
-        End With
         GetErrorData = bytRet
     End Function
 
