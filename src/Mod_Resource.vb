@@ -102,12 +102,12 @@ Module Mod_Resource
 
             ReDim tBand(b).tGp(tBand(b).gpNum - 1)
             For g = 0 To UBound(tBand(b).tGp)
-                gpPage = topPage + eep(topPage + (14 + g) \ 32).data((14 + g) Mod 32)
+                gpPage = topPage + eep(topPage + (14 + g) \ EEPROM_PAGE_SIZE).data((14 + g) Mod EEPROM_PAGE_SIZE)
                 tBand(b).tGp(g).name = getEepString(eep(gpPage), 1, 4)
 
                 ReDim tBand(b).tGp(g).tCh(eep(gpPage).data(8) - 1)
                 For c = 0 To UBound(tBand(b).tGp(g).tCh)
-                    freq = topFreq + eep(gpPage + (13 + 2 * c) \ 32).data((13 + 2 * c) Mod 32) * 256 + eep(gpPage + (12 + 2 * c) \ 32).data((12 + 2 * c) Mod 32)
+                    freq = topFreq + eep(gpPage + (13 + 2 * c) \ EEPROM_PAGE_SIZE).data((13 + 2 * c) Mod EEPROM_PAGE_SIZE) * 256 + eep(gpPage + (12 + 2 * c) \ EEPROM_PAGE_SIZE).data((12 + 2 * c) Mod EEPROM_PAGE_SIZE)
                     tBand(b).tGp(g).tCh(c).name = (c + 1).ToString("00")
                     tBand(b).tGp(g).tCh(c).intFreq = freq
                     tBand(b).tGp(g).tCh(c).strFreq = (freq \ 40) & "." & ((freq Mod 40) * 25).ToString("000")
