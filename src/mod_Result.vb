@@ -79,19 +79,19 @@ Module Mod_Result
             ' leaves the form untouched and still returns True.
             Select Case ResultEvent
 
-                Case 1, 3
+                Case EVT_RESULT_ERASE, EVT_RESULT_READ
                     '------------------------------------------------------------------------------
                     '   case erase or read
                     '------------------------------------------------------------------------------
                     Select Case ResultEvent
-                        Case 1
+                        Case EVT_RESULT_ERASE
                             .Text = STR_TITLE_ERASE_RESULT
-                        Case 3
+                        Case EVT_RESULT_READ
                             .Text = STR_TITLE_READ_RESULT
                     End Select
 
                     Select Case ResultEvent
-                        Case 1
+                        Case EVT_RESULT_ERASE
                             ErrMsg(0) = ERASE_ERR_MSG1
                             ErrMsg(1) = ERASE_ERR_MSG2
                             ErrMsg(2) = ERASE_ERR_MSG3
@@ -102,7 +102,7 @@ Module Mod_Result
                             ErrKindMapping(1) = 2
                             ErrKindMapping(2) = 3
 
-                        Case 3
+                        Case EVT_RESULT_READ
                             ErrMsg(0) = READ_ERR_MSG1
                             ErrMsg(1) = READ_ERR_MSG2
                             ErrMsg(2) = READ_ERR_MSG3
@@ -153,9 +153,9 @@ Module Mod_Result
                     Form_Result.Visible = True
 
                     '=== reset ResultEvent
-                    ResultEvent = 0
+                    ResultEvent = EVT_RESULT_NONE
 
-                Case 2
+                Case EVT_RESULT_WRITE
                     '------------------------------------------------------------------------------
                     '   case write
                     '------------------------------------------------------------------------------
@@ -201,25 +201,25 @@ Module Mod_Result
                     Form_Result.Visible = True
 
                     '=== reset ResultEvent
-                    ResultEvent = 0
+                    ResultEvent = EVT_RESULT_NONE
 
-                Case 4, 5
+                Case EVT_RESULT_SEARCH, EVT_RESULT_ADD_DEVICE
                     '------------------------------------------------------------------------------
                     '   case search or add a new device
                     '------------------------------------------------------------------------------
                     Select Case ResultEvent
-                        Case 4
+                        Case EVT_RESULT_SEARCH
                             .Text = STR_TITLE_SEARCH_RESULT
-                        Case 5
+                        Case EVT_RESULT_ADD_DEVICE
                             .Text = STR_TITLE_ADD_DEVICE_RESULT
                     End Select
 
                     Select Case ResultEvent
-                        Case 4
+                        Case EVT_RESULT_SEARCH
                             ' Search and add-device have only one message, for result code 1.
                             ErrMsg(0) = SEARCH_ERR_MSG1
                             ErrKindMapping(0) = 1
-                        Case 5
+                        Case EVT_RESULT_ADD_DEVICE
                             ErrMsg(0) = ADD_DEVICE_ERR_MSG1
                             ErrKindMapping(0) = 1
                     End Select
@@ -254,7 +254,7 @@ Module Mod_Result
                     Form_Result.Visible = True
 
                     '=== reset ResultEvent
-                    ResultEvent = 0
+                    ResultEvent = EVT_RESULT_NONE
 
             End Select
 
