@@ -205,7 +205,7 @@ Public Class Form_CustomSetting
             If (Mid(headerText, 1, 1) = "C") Then
                 columnIndex = CInt(Mid(headerText, 2, 2))
 
-                If (columnIndex > 0 And columnIndex <= 12) Then
+                If (columnIndex > 0 And columnIndex <= CUSTOM_GP_NUM) Then
                     isTargetColumn = True
                     tMyInfo.tUiInfo.dgv_band_selectedColumnIndex = columnIndex - 1
                 End If
@@ -260,8 +260,8 @@ Public Class Form_CustomSetting
             Case 0          'Use
                 If (DG_TV_CH.Rows(e.RowIndex).Cells(0).EditedFormattedValue = False) Then
                     ' An unused band shows no start or end frequency.
-                    DG_TV_CH.Rows(e.RowIndex).Cells(3).Value = ""
-                    DG_TV_CH.Rows(e.RowIndex).Cells(4).Value = "" 'Clear cells
+                    DG_TV_CH.Rows(e.RowIndex).Cells(D_INDEX_DOWN_VALUE).Value = ""
+                    DG_TV_CH.Rows(e.RowIndex).Cells(D_INDEX_UP_VALUE).Value = "" 'Clear cells
 
                 Else
                     ' \ is integer division, so the ratio truncates. For example, step 250 and
@@ -300,7 +300,7 @@ Public Class Form_CustomSetting
         If CustomSettingEvent <> D_CUSTOM_EVENT_TYPE.D_ENABLE Then Exit Sub
 
         ' Flags exist for columns 0 to 11.
-        If (tempNum <= 11) Then
+        If (tempNum <= NUM_CUSTOM_GP) Then
             tMyInfo.tUiInfo.backAllCustomChannel_ValueChange(tempNum) = True
         End If
 
@@ -316,7 +316,7 @@ Public Class Form_CustomSetting
         freqIndex = e.ColumnIndex
         chIndex = e.RowIndex
         ' Handles only rows within the selected channel count.
-        If (freqIndex <= 11) And (chIndex <= tempChannel - 1) Then
+        If (freqIndex <= NUM_CUSTOM_GP) And (chIndex <= tempChannel - 1) Then
             If tMyInfo.tUiInfo.backAllCustomChannel_ValueChange(freqIndex) = True Then
                 tMyInfo.tUiInfo.backAllCustomChannel_ValueChange(freqIndex) = False
 
@@ -336,7 +336,7 @@ Public Class Form_CustomSetting
                     End If
                 End If
             Else
-                For i = 0 To 11
+                For i = 0 To NUM_CUSTOM_GP
                     tMyInfo.tUiInfo.backAllCustomChannel_ValueChange(i) = False
                 Next
             End If
