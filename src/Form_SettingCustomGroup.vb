@@ -81,7 +81,7 @@ Public Class Form_SettingCustomGroup
             Case SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_IGNORE_1CH
                 ' Events are swallowed until the radio for the stored band is the one firing; only
                 ' that handler puts the state back to READY.
-                If tMyInfo.tSettingCustomGroup.tmpBandIndex = 0 Then
+                If tMyInfo.tSettingCustomGroup.tmpBandIndex = E_BAND.BAND1 Then
                     SettingCustomGP_DispState = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_READY
                 End If
                 Exit Sub
@@ -114,7 +114,7 @@ Public Class Form_SettingCustomGroup
                 Exit Sub
 
             Case SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_IGNORE_1CH
-                If tMyInfo.tSettingCustomGroup.tmpBandIndex = 1 Then
+                If tMyInfo.tSettingCustomGroup.tmpBandIndex = E_BAND.BAND2 Then
                     SettingCustomGP_DispState = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_READY
                 End If
                 Exit Sub
@@ -147,7 +147,7 @@ Public Class Form_SettingCustomGroup
                 Exit Sub
 
             Case SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_IGNORE_1CH
-                If tMyInfo.tSettingCustomGroup.tmpBandIndex = 2 Then
+                If tMyInfo.tSettingCustomGroup.tmpBandIndex = E_BAND.BAND3 Then
                     SettingCustomGP_DispState = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_READY
                 End If
                 Exit Sub
@@ -180,7 +180,7 @@ Public Class Form_SettingCustomGroup
                 Exit Sub
 
             Case SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_IGNORE_1CH
-                If tMyInfo.tSettingCustomGroup.tmpBandIndex = 3 Then
+                If tMyInfo.tSettingCustomGroup.tmpBandIndex = E_BAND.BAND4 Then
                     SettingCustomGP_DispState = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_READY
                 End If
                 Exit Sub
@@ -213,7 +213,7 @@ Public Class Form_SettingCustomGroup
                 Exit Sub
 
             Case SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_IGNORE_1CH
-                If tMyInfo.tSettingCustomGroup.tmpBandIndex = 4 Then
+                If tMyInfo.tSettingCustomGroup.tmpBandIndex = E_BAND.BAND5 Then
                     SettingCustomGP_DispState = SettingCustomGP_Disp_state_Enum.E_STATE_SETTING_READY
                 End If
                 Exit Sub
