@@ -91,7 +91,7 @@ Public Class Form_Top
         'Function     : Btn_Read_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Read_Top_Job(0)
+        Mod_Top.Btn_Read_Top_Job(DEST_INDEX_0)
     End Sub
 
     Private Sub Btn_Read2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Read2.Click
@@ -102,7 +102,7 @@ Public Class Form_Top
         'Function     : Btn_Read_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Read_Top_Job(1)
+        Mod_Top.Btn_Read_Top_Job(DEST_INDEX_1)
     End Sub
 
     Private Sub Btn_Read3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Read3.Click
@@ -113,7 +113,7 @@ Public Class Form_Top
         'Function     : Btn_Read_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Read_Top_Job(2)
+        Mod_Top.Btn_Read_Top_Job(DEST_INDEX_2)
     End Sub
 
     Private Sub Btn_Read4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Read4.Click
@@ -124,7 +124,7 @@ Public Class Form_Top
         'Function     : Btn_Read_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Read_Top_Job(3)
+        Mod_Top.Btn_Read_Top_Job(DEST_INDEX_3)
     End Sub
 
     Private Sub Btn_Read5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Read5.Click
@@ -135,7 +135,7 @@ Public Class Form_Top
         'Function     : Btn_Read_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Read_Top_Job(4)
+        Mod_Top.Btn_Read_Top_Job(DEST_INDEX_4)
     End Sub
 
     ''' <summary>
@@ -149,7 +149,7 @@ Public Class Form_Top
         'Function     : Btn_Property_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Property_Top_Job(0)
+        Mod_Top.Btn_Property_Top_Job(DEST_INDEX_0)
     End Sub
 
     Private Sub Btn_Property2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Property2.Click
@@ -160,7 +160,7 @@ Public Class Form_Top
         'Function     : Btn_Property_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Property_Top_Job(1)
+        Mod_Top.Btn_Property_Top_Job(DEST_INDEX_1)
     End Sub
 
     Private Sub Btn_Property3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Property3.Click
@@ -171,7 +171,7 @@ Public Class Form_Top
         'Function     : Btn_Property_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Property_Top_Job(2)
+        Mod_Top.Btn_Property_Top_Job(DEST_INDEX_2)
     End Sub
 
     Private Sub Btn_Property4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Property4.Click
@@ -182,7 +182,7 @@ Public Class Form_Top
         'Function     : Btn_Property_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Property_Top_Job(3)
+        Mod_Top.Btn_Property_Top_Job(DEST_INDEX_3)
     End Sub
 
     Private Sub Btn_Property5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Property5.Click
@@ -193,7 +193,7 @@ Public Class Form_Top
         'Function     : Btn_Property_Top_Job
         'Namespace    : Mod_Top
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
-        Mod_Top.Btn_Property_Top_Job(4)
+        Mod_Top.Btn_Property_Top_Job(DEST_INDEX_4)
     End Sub
 
     Private Sub Btn_Erase_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_Erase.Click
@@ -330,9 +330,9 @@ Public Class Form_Top
         'Time out event
         '++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
         TimTimeout.Stop()
-        ' The value 5 is what other code sees in ComStatus once the 500 ms have passed without a
+        ' The value Sts_TimeOut is what other code sees in ComStatus once the 500 ms have passed without a
         ' stop.
-        ComStatus = 5
+        ComStatus = Sts_TimeOut
     End Sub
 
     ''' <summary>
@@ -504,7 +504,7 @@ Public Class Form_Top
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
                         ' The row index is set before Show, so the delete handler knows which file
                         ' name to clear.
-                        selectedMouseDownTextBoxIndex = 0
+                        selectedMouseDownTextBoxIndex = DEST_INDEX_0
                         ContextMenuStrip2.Show(Txt_FileName1, New Point(e.X, e.Y))
                     End If
                 End If
@@ -525,7 +525,7 @@ Public Class Form_Top
             If e.X >= 0 And e.Y >= 0 Then
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
-                        selectedMouseDownTextBoxIndex = 1
+                        selectedMouseDownTextBoxIndex = DEST_INDEX_1
                         ContextMenuStrip2.Show(Txt_FileName2, New Point(e.X, e.Y))
                     End If
                 End If
@@ -546,7 +546,7 @@ Public Class Form_Top
             If e.X >= 0 And e.Y >= 0 Then
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
-                        selectedMouseDownTextBoxIndex = 2
+                        selectedMouseDownTextBoxIndex = DEST_INDEX_2
                         ContextMenuStrip2.Show(Txt_FileName3, New Point(e.X, e.Y))
                     End If
                 End If
@@ -567,7 +567,7 @@ Public Class Form_Top
             If e.X >= 0 And e.Y >= 0 Then
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
-                        selectedMouseDownTextBoxIndex = 3
+                        selectedMouseDownTextBoxIndex = DEST_INDEX_3
                         ContextMenuStrip2.Show(Txt_FileName4, New Point(e.X, e.Y))
                     End If
                 End If
@@ -588,7 +588,7 @@ Public Class Form_Top
             If e.X >= 0 And e.Y >= 0 Then
                 If e.X <= i_TextboxSizeWidth And selectedMouseDownX <= i_TextboxSizeWidth Then
                     If e.Y <= i_TextboxSizeHeight And selectedMouseDownY <= i_TextboxSizeHeight Then
-                        selectedMouseDownTextBoxIndex = 4
+                        selectedMouseDownTextBoxIndex = DEST_INDEX_4
                         ContextMenuStrip2.Show(Txt_FileName5, New Point(e.X, e.Y))
                     End If
                 End If
