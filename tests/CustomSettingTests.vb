@@ -46,14 +46,14 @@ Public Class CustomSettingTests
                    Assert.Equal(path, IniFileData.loc1src2)
 
                    UI.OnForm(Of Form_CustomSetting)(Sub(f) loaded = UI.GroupOf(f, 2))
-                   Btn_Property_Top_Job(1)
+                   Btn_Property_Top_Job(DEST_INDEX_1)
                End Sub)
 
         Assert.Equal(1, saved(0))
         Assert.NotNull(saved(1))
         Assert.Equal(saved, loaded)
         Assert.True(ReadSrcFile(bytes, path))
-        Assert.Equal(E_RESULT.OK, CheckSrcFile(1, bytes))
+        Assert.Equal(E_RESULT.OK, CheckSrcFile(DEST_INDEX_1, bytes))
     End Sub
 
     <Fact>
