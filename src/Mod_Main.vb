@@ -47,7 +47,7 @@ Module Mod_Main
             '------------------------------------------------------------------------------
             '   Region Setting 表示
             '------------------------------------------------------------------------------
-            RegionSettingEvent = 1
+            RegionSettingEvent = EVT_REGION_SETTING_INIT
             Form_RegionSetting.ShowDialog()
             If Form_Top.Visible = False Then End
         Else
@@ -226,13 +226,13 @@ CatchSub:
         '============================================================
         '   パラメーターチェック
         '============================================================
-        If tData.location <= 0 Or tData.location > 4 Then GoTo CatchFunction
+        If tData.location <= 0 Or tData.location > MAX_LOCATION Then GoTo CatchFunction
 
         '------------------------------------------------------------
         '   2010.11.11
         '   LocationDispFlag 値不正ならば、Region表示
         '------------------------------------------------------------
-        If tData.selLocDisp > 1 Then      '0:Region表示、1:Region無表示
+        If tData.selLocDisp > MAX_SEL_LOC_DISP Then      '0:Region表示、1:Region無表示
             GoTo CatchFunction
         End If
 
@@ -458,14 +458,14 @@ CatchFunction:
         'それぞれのデスティネーション毎のチャンネル数が決まったので配列サイズ拡張
         '============================================================
         Select Case tmpIndex + 1
-            Case 1
+            Case E_LOCATION.JAPAN
                 '全てのデスティネーションの名前等設定用配列を確保
                 For j = 0 To LDNum_Table(tmpIndex) - 1
                     ' Preserve keeps entries already present. The upper bound is the largest
                     ' channel index, so the array holds one more element than that index.
                     ReDim Preserve tMyInfo.tDest(j).tTVChannel(maxArraySize(j))
                 Next
-            Case 2, 3, 4
+            Case E_LOCATION.USA, E_LOCATION.EUROPE, E_LOCATION.CHINA
                 '全てのロケーションの名前等設定用配列を確保
 
                 'StackOverFlow対策
@@ -576,7 +576,7 @@ CatchFunction:
         ' Only the source paths of the current location are checked, and location 5 matches no
         ' case. File.Exists returns False for an invalid path instead of throwing.
         Select Case IniFileData.location
-            Case 1
+            Case E_LOCATION.JAPAN
                 If IniFileData.loc1src1 <> "" Then
                     If File.Exists(IniFileData.loc1src1) = False Then
                         IniFileData.loc1src1 = ""
@@ -613,7 +613,7 @@ CatchFunction:
                     Call WriteIniFile(IniFileData)
                 End If
 
-            Case 2
+            Case E_LOCATION.USA
                 If IniFileData.loc2src1 <> "" Then
                     If File.Exists(IniFileData.loc2src1) = False Then
                         IniFileData.loc2src1 = ""
@@ -637,7 +637,7 @@ CatchFunction:
                     Call WriteIniFile(IniFileData)
                 End If
 
-            Case 3
+            Case E_LOCATION.EUROPE
                 If IniFileData.loc3src1 <> "" Then
                     If File.Exists(IniFileData.loc3src1) = False Then
                         IniFileData.loc3src1 = ""
@@ -666,7 +666,7 @@ CatchFunction:
                     Call WriteIniFile(IniFileData)
                 End If
 
-            Case 4
+            Case E_LOCATION.CHINA
                 If IniFileData.loc4src1 <> "" Then
                     If File.Exists(IniFileData.loc4src1) = False Then
                         IniFileData.loc4src1 = ""
@@ -796,7 +796,7 @@ CatchSub:
         ' counted, the buffers are sized to the total, and then they are filled in group order.
         ' Location 5 matches no case, and location 4 fills destination 0 only.
         Select Case IniFileData.location
-            Case 1
+            Case E_LOCATION.JAPAN
                 ' Destination
                 For j = 0 To UBound(tMyInfo.tDest)
                     Select Case j
@@ -880,7 +880,7 @@ CatchSub:
                     End Select
                 Next j
 
-            Case 2
+            Case E_LOCATION.USA
                 For j = 0 To UBound(tMyInfo.tDest)
 
                     Select Case j
@@ -942,7 +942,7 @@ CatchSub:
                     End Select
                 Next j
 
-            Case 3
+            Case E_LOCATION.EUROPE
                 For j = 0 To UBound(tMyInfo.tDest)
 
                     Select Case j
@@ -983,7 +983,7 @@ CatchSub:
                     End Select
                 Next j
 
-            Case 4
+            Case E_LOCATION.CHINA
                 For j = 0 To UBound(tMyInfo.tDest)
                     Select Case j
                         Case 0

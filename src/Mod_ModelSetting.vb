@@ -21,9 +21,9 @@ ERR_HANDLE:
     Public Sub Btn_OK_ModelSetting_Job()
         '=== Declare ===
         '=== Initialize ===
-        CustomSettingEvent = 1
+        CustomSettingEvent = EVT_CUSTOM_SETTING_NEW
 
-        CustomGP_DispState = 1
+        CustomGP_DispState = STS_DISP_CG_SETTING_CREATE_NEW
         ' SubMsg's CG_UPDATE message reads the model name from LD_Table with this index, so it
         ' must be stored before that message can appear.
         tMyInfo.tModelSetting.selectedIndex = Form_ModelSetting.Cmb_Model.SelectedIndex

@@ -40,8 +40,8 @@ L0:
     End Function
 
     ''' <summary>
-    ''' RegionSettingEvent 1 (menu bar) applies the choice at once and reloads in this process. 2
-    ''' (device list) asks first and restarts on a region change. Returns False on any error; at
+    ''' RegionSettingEvent 1 (start-up) applies the choice at once and reloads in this process. 2
+    ''' (Option menu) asks first and restarts on a region change. Returns False on any error; at
     ''' start (1) an error ends the program instead.
     ''' </summary>
     Public Function Btn_OK_RegionSetting_Job()
@@ -54,8 +54,8 @@ L0:
 
         With Form_RegionSetting
             Select Case RegionSettingEvent
-                'Menu bar
-                Case 1
+                'Start-up, from Load_Main_Job
+                Case EVT_REGION_SETTING_INIT
                     ' Every control in Panel1 must be a RadioButton; anything else fails the cast
                     ' and the function returns False.
                     For Each radio In .Panel1.Controls 'Panel1: Group box name 
@@ -97,8 +97,8 @@ L0:
                     Form_Top.Visible = False
                     Form_Top.Show()
 
-                'Device list
-                Case 2
+                'Option menu, from Menu_RegionSetting_Job
+                Case EVT_REGION_SETTING_MENU
                     Select Case .CB_work.Checked
                         Case False
                             If (IniFileData.selLocDisp <> 1) Then
@@ -190,7 +190,7 @@ L0:
         Exit Function
 L2:
         ' At start there is no main window to go back to: end with Load_Main_Job's INI file message.
-        If RegionSettingEvent = 1 Then
+        If RegionSettingEvent = EVT_REGION_SETTING_INIT Then
             Call SubMsg(E_MSG_INDEX.ERR_INI_FILE, "", Form_Top.Text)
             End
         End If
