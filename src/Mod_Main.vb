@@ -787,11 +787,11 @@ CatchSub:
     Private Sub make_Band_All_Freq()
 
         Dim Ch As Integer                                      'チャンネル数合計
-        Dim bandSize As Integer                                'バンドサイズ
+        Dim startGp As Integer                                 'バンドサイズ
         Dim mGp As Integer                                     'メモリーグループサイズ
         Dim i, j, k As Integer
 
-        ' For each band, bandSize is the index of the first tGp group taken and mGp is the number
+        ' For each band, startGp is the index of the first tGp group taken and mGp is the number
         ' of consecutive groups; for example, 19 and 4 take groups 19 to 22. Their channels are
         ' counted, the buffers are sized to the total, and then they are filled in group order.
         ' Location 5 matches no case, and location 4 fills destination 0 only.
@@ -804,9 +804,9 @@ CatchSub:
                         Case 0, 1
                             For i = 0 To UBound(tMyInfo.tDest(j).tBand_Group_Ch)
                                 Ch = 0
-                                bandSize = 19
+                                startGp = 19
                                 mGp = 4
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ' A count of 0 gives ReDim(-1), which is an empty array. A group
@@ -815,7 +815,7 @@ CatchSub:
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
 
                             ' Port C
@@ -825,25 +825,25 @@ CatchSub:
                                 ' Every band except the last takes groups 19 to 22, and the last
                                 ' takes group 15 only.
                                 If i < UBound(tMyInfo.tDest(j).tBand_Group_Ch) Then
-                                    bandSize = 19
+                                    startGp = 19
                                     mGp = 4
-                                    For k = bandSize To bandSize + mGp - 1
+                                    For k = startGp To startGp + mGp - 1
                                         Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                     Next k
                                     ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                     ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                     '予約コマンド領域格納
-                                    Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                    Call set_band_all_freq(j, i, k, startGp, mGp)
                                 Else
-                                    bandSize = 15
+                                    startGp = 15
                                     mGp = 1
-                                    For k = bandSize To bandSize + mGp - 1
+                                    For k = startGp To startGp + mGp - 1
                                         Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                     Next k
                                     ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                     ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                     '予約コマンド領域格納
-                                    Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                    Call set_band_all_freq(j, i, k, startGp, mGp)
                                 End If
                             Next i
 
@@ -852,30 +852,30 @@ CatchSub:
                             For i = 0 To UBound(tMyInfo.tDest(j).tBand_Group_Ch)
                                 Ch = 0
                                 ' Group 0 alone supplies every band of this destination.
-                                bandSize = 0
+                                startGp = 0
                                 mGp = 1
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
 
                             ' Port E
                         Case 4
                             For i = 0 To UBound(tMyInfo.tDest(j).tBand_Group_Ch)
                                 Ch = 0
-                                bandSize = 15
+                                startGp = 15
                                 mGp = 1
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
                     End Select
                 Next j
@@ -887,15 +887,15 @@ CatchSub:
                         Case 0
                             For i = 0 To UBound(tMyInfo.tDest(j).tBand_Group_Ch)
                                 Ch = 0
-                                bandSize = 19
+                                startGp = 19
                                 mGp = 4
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
 
                         Case 1
@@ -904,19 +904,19 @@ CatchSub:
                                 ' Band index 1 takes groups 15 to 17, and every other band takes
                                 ' groups 19 to 22.
                                 If i = 1 Then
-                                    bandSize = 15
+                                    startGp = 15
                                     mGp = 3
                                 Else
-                                    bandSize = 19
+                                    startGp = 19
                                     mGp = 4
                                 End If
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
 
                         Case 2
@@ -925,19 +925,19 @@ CatchSub:
                                 ' The last band takes groups 10 and 11, and the others take groups
                                 ' 19 to 22.
                                 If i = UBound(tMyInfo.tDest(j).tBand_Group_Ch) Then
-                                    bandSize = 10
+                                    startGp = 10
                                     mGp = 2
                                 Else
-                                    bandSize = 19
+                                    startGp = 19
                                     mGp = 4
                                 End If
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
                     End Select
                 Next j
@@ -952,33 +952,33 @@ CatchSub:
                                 ' Band index 1 takes groups 7 and 8, and every other band takes
                                 ' groups 15 to 17.
                                 If i = 1 Then
-                                    bandSize = 7
+                                    startGp = 7
                                     mGp = 2
                                 Else
-                                    bandSize = 15
+                                    startGp = 15
                                     mGp = 3
                                 End If
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
 
                         Case 1, 2, 3
                             For i = 0 To UBound(tMyInfo.tDest(j).tBand_Group_Ch)
                                 Ch = 0
-                                bandSize = 15
+                                startGp = 15
                                 mGp = 3
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
                     End Select
                 Next j
@@ -992,19 +992,19 @@ CatchSub:
                                 ' The last band takes group 7 only, and the others take groups 15
                                 ' to 17.
                                 If i = UBound(tMyInfo.tDest(j).tBand_Group_Ch) Then
-                                    bandSize = 7
+                                    startGp = 7
                                     mGp = 1
                                 Else
-                                    bandSize = 15
+                                    startGp = 15
                                     mGp = 3
                                 End If
-                                For k = bandSize To bandSize + mGp - 1
+                                For k = startGp To startGp + mGp - 1
                                     Ch = Ch + tMyInfo.tDest(j).tBand_Group_Ch(i).tGp(k).tCh.Length
                                 Next k
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).intFreq(Ch - 1)
                                 ReDim tMyInfo.tDest(j).tBandAllFreq(i).strFreq(Ch - 1)
                                 '予約コマンド領域格納
-                                Call set_band_all_freq(j, i, k, bandSize, mGp)
+                                Call set_band_all_freq(j, i, k, startGp, mGp)
                             Next i
                     End Select
 
