@@ -404,7 +404,6 @@ CatchFunction:
         Dim maxCH As Integer                                '全てのデスティネーションを見た時の最大チャンネル数
         Dim tmpLinCode As Integer                           '既に発売済みのLocationのローカルコードに置き換えた変数
         Dim tmpCount As Integer                             'チャンネル数用変数
-        Dim tmpName As String                               '名前用変数
         Dim tmpIndex As Integer                             'インデックス用変数
         Dim tmpStartFreq As Integer                         '開始周波数用スクラッチパッド
         Dim tmpEndFreq As Integer                           '終了周波数用スクラッチパッド
@@ -497,7 +496,6 @@ CatchFunction:
                     '同じローカルコードがあった
                     If CInt(tmpSplit(1)) = LDCode_Table(tmpIndex, j) Then
                         'テレビチャンネル名
-                        tmpName = tmpSplit(5)
                         'ローカルコードに対する情報格納
                         tmpLinCode = CInt(tmpSplit(2))
                         tmpCount = CInt(tmpSplit(3))
@@ -505,7 +503,7 @@ CatchFunction:
                         tmpEndFreq = CInt(tmpSplit(7))
 
                         '名前
-                        tMyInfo.tDest(j).tTVChannel(tmpCount).name = tmpName
+                        tMyInfo.tDest(j).tTVChannel(tmpCount).name = tmpSplit(5)
                         '表示フラグ
                         If CInt(tmpSplit(4)) <> 0 Then        '0以外を全て表示
                             tMyInfo.tDest(j).tTVChannel(tmpCount).dispFlag = True
@@ -714,8 +712,7 @@ CatchFunction:
             ' Leaves tBandAllFreq with one entry per tBand_Group_Ch entry. ReDim without Preserve
             ' clears any earlier contents.
             For bi = 0 To UBound(tMyInfo.tDest(s).tBand_Group_Ch)
-                Dim chSize As Integer = UBound(tMyInfo.tDest(s).tBand_Group_Ch)
-                ReDim tMyInfo.tDest(s).tBandAllFreq(chSize)
+                ReDim tMyInfo.tDest(s).tBandAllFreq(UBound(tMyInfo.tDest(s).tBand_Group_Ch))
             Next
         Next
 
@@ -1032,8 +1029,6 @@ CatchSub:
     Private Sub set_band_all_freq(ByVal sIndex As Integer, ByVal bIndex As Integer, ByVal gIndex As Integer, ByVal startGP As Integer, ByVal gpSize As Integer)
         Dim chSizeGP As Integer    'GPそれぞれのチャンネルサイズ
         Dim i, shiftCh As Integer
-        Dim tmpInt As Integer
-        Dim tmpStr As String
         shiftCh = 0
 
         ' Errors are handled here and are not passed to the caller.
@@ -1047,12 +1042,10 @@ CatchSub:
         For gIndex = startGP To startGP + gpSize - 1
             chSizeGP = UBound(tMyInfo.tDest(sIndex).tBand_Group_Ch(bIndex).tGp(gIndex).tCh)
             For i = 0 To chSizeGP
-                tmpInt = tMyInfo.tDest(sIndex).tBand_Group_Ch(bIndex).tGp(gIndex).tCh(i).intFreq
-                tmpStr = tMyInfo.tDest(sIndex).tBand_Group_Ch(bIndex).tGp(gIndex).tCh(i).strFreq
                 ' CUShort throws for values below 0 or above 65535. The local handler then stops
                 ' silently, leaving the remaining slots at their defaults.
-                tMyInfo.tDest(sIndex).tBandAllFreq(bIndex).intFreq(i + shiftCh) = CUShort(tmpInt)
-                tMyInfo.tDest(sIndex).tBandAllFreq(bIndex).strFreq(i + shiftCh) = tmpStr
+                tMyInfo.tDest(sIndex).tBandAllFreq(bIndex).intFreq(i + shiftCh) = CUShort(tMyInfo.tDest(sIndex).tBand_Group_Ch(bIndex).tGp(gIndex).tCh(i).intFreq)
+                tMyInfo.tDest(sIndex).tBandAllFreq(bIndex).strFreq(i + shiftCh) = tMyInfo.tDest(sIndex).tBand_Group_Ch(bIndex).tGp(gIndex).tCh(i).strFreq
 
             Next i
             ' shiftCh is the next free slot. For example, groups of 3 and 2 channels fill slots 0
