@@ -72,8 +72,8 @@ Module Mod_SrcFile
         Dim TVSize As Integer = FILE_TV_BAND_ITEM_SIZE * intNumOfTVBand
         ' Group area: CH_NUM_MAX_CUSTOM_GP records, each a use flag, a band code and two bytes per
         ' slot, where the slot count is the combo box value. Example: 16 slots give 2 + 32 = 34
-        ' bytes per record, so 12 records take 408 bytes. The group loop below writes exactly 12
-        ' records, so the footer lands at the array end only while CH_NUM_MAX_CUSTOM_GP is 12.
+        ' bytes per record, so 12 records take 408 bytes. The group loop below writes groups 0 to
+        ' NUM_CUSTOM_GP, which is CH_NUM_MAX_CUSTOM_GP - 1, so the footer lands at the array end.
         Dim CGSize As Integer = intMaxCustomCHNum * (2 + 2 * intMaxCustomGPNum)
         Dim DLMSize As Integer = TVSize + CGSize
         Dim FooterSize As Integer = FILE_FOOTER_SIZE
@@ -102,7 +102,7 @@ Module Mod_SrcFile
                     '１番目のみでOK
                     If intIndex = 16 Then
                         strCustomName = obj_Txt_Custom_Name.Text
-                        For intFreqIndex = 0 To 8 - 1
+                        For intFreqIndex = 0 To FILE_CUSTOM_NAME_SIZE - 1
                             '1文字取り出す
                             strCustomNameOne = Mid(strCustomName, intFreqIndex + 1, 1)
                             If strCustomNameOne <> "" Then
@@ -131,7 +131,7 @@ Module Mod_SrcFile
                     pBytAry(intIndex) = CByte(intNumOfTVBand)
                 Case 36
                     ' Group count; it must not exceed CH_NUM_MAX_CUSTOM_GP when read back.
-                    pBytAry(intIndex) = 12
+                    pBytAry(intIndex) = CH_NUM_MAX_CUSTOM_GP
                 Case 37
                     ' Slots per group; this is read back as maxCustomCHNum and must appear in
                     ' IniFileData.customCHList.
@@ -199,7 +199,7 @@ Module Mod_SrcFile
             Next chBand1
         End If
 
-        For chBand2 = 0 To 11
+        For chBand2 = 0 To NUM_CUSTOM_GP
 
             '使用フラグエラーチェック用に働く変数
             bIndex = intIndex
@@ -315,22 +315,22 @@ ERR_MakeSrcData:
         'TVバンド
         For intIndex = 0 To customGroupNum - 1
 
-            If (bytAry(tvChIndex + intIndex * 3) = 0) Then
+            If (bytAry(tvChIndex + intIndex * FILE_TV_BAND_ITEM_SIZE) = 0) Then
                 makeCustomFlag = 1
                 Exit Function
             End If
-            If (bytAry(tvChIndex + intIndex * 3 + 1) <> 0) Then
+            If (bytAry(tvChIndex + intIndex * FILE_TV_BAND_ITEM_SIZE + 1) <> 0) Then
                 makeCustomFlag = 1
                 Exit Function
             End If
-            If (bytAry(tvChIndex + intIndex * 3 + 2) <> 0) Then
+            If (bytAry(tvChIndex + intIndex * FILE_TV_BAND_ITEM_SIZE + 2) <> 0) Then
                 makeCustomFlag = 1
                 Exit Function
             End If
         Next intIndex
 
         Dim cgChIndex As Integer = FILE_HEADER_SIZE + FILE_TV_BAND_ITEM_SIZE * customGroupNum
-        For intIndex = 0 To 11
+        For intIndex = 0 To NUM_CUSTOM_GP
             If bytAry(cgChIndex + intIndex * (customChNum * 2 + 2)) = 1 Then
                 makeCustomFlag = 1
                 Exit Function
@@ -511,7 +511,7 @@ ERR_ReadSrcFile:
         'No1##########################################################################
         'ロケーション情報が適切であること。
         ckDat = bAray(32)
-        If (ckDat = 0) Or (ckDat > 4) Then
+        If (ckDat = 0) Or (ckDat > FILE_MAX_LOCATION) Then
             Return E_RESULT.ERR1
         End If
         'ロケーション情報が適切であれば、ROMのロケーション情報と相違ないこと。
@@ -884,7 +884,7 @@ ERR_DeleteUpdateData:
         customChNum = bytAry(37)
 
         For chBand2 = 0 To customGroupNum - 1
-            If ((locData = 2) And (modelIndex = 1)) Then
+            If ((locData = USE_LOCATION_2) And (modelIndex = 1)) Then
                 If chBand2 <> 7 Then
                     If bytAry(256 + 3 * chBand2) = 0 Then
                         IsSrcFileCustomized = True
@@ -899,7 +899,7 @@ ERR_DeleteUpdateData:
                         Exit Function
                     End If
                 End If
-            ElseIf ((locData = 3) And (modelIndex = 3)) Then
+            ElseIf ((locData = USE_LOCATION_3) And (modelIndex = 3)) Then
                 If (chBand2 <> 3) And (chBand2 <> 4) Then
                     If bytAry(256 + 3 * chBand2) = 0 Then
                         IsSrcFileCustomized = True
@@ -935,7 +935,7 @@ ERR_DeleteUpdateData:
             Exit Function
         End If
 
-        For chBand2 = 0 To 11
+        For chBand2 = 0 To NUM_CUSTOM_GP
             ' Address of group chBand2's use flag: 256 + 3 per TV band + record size × group.
             ' Example: 5 bands, 16 slots and group 2 give 256 + 15 + 68 = 339.
             If bytAry(256 + 3 * CInt(customGroupNum) + (customChNum * 2 + 2) * chBand2) = 1 Then
@@ -993,7 +993,7 @@ ERR_isSrcFileCustomized:
             Return rtnFlg
         End If
 
-        For chBand2 = 0 To 11
+        For chBand2 = 0 To NUM_CUSTOM_GP
             If bytAry(256 + 3 * customGroupNum + (customChNum * 2 + 2) * chBand2) = 1 Then
                 cgUseFlg = False
                 Exit For
@@ -1089,7 +1089,7 @@ ERR_CheckSrcFileAbleToWrite:
         Next chBand2
 
         Select Case locData
-            Case 1
+            Case USE_LOCATION_1
                 Select Case intNum
                     Case DEST_INDEX_JB, DEST_INDEX_JAB, DEST_INDEX_J43B, DEST_INDEX_J34B
                         For chBand2 = 0 To UBound(ar_check_tv_band)
@@ -1119,7 +1119,7 @@ ERR_CheckSrcFileAbleToWrite:
                         Next chBand2
 
                 End Select
-            Case 2
+            Case USE_LOCATION_2
                 For chBand2 = 0 To UBound(ar_check_tv_band)
                     If (ar_check_tv_band(chBand2).tvUseFlg = True) Then
                         reObj = Check_GreaterOrEqual_LessOrEqual(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
@@ -1128,7 +1128,7 @@ ERR_CheckSrcFileAbleToWrite:
                         End If
                     End If
                 Next chBand2
-            Case 3, 4
+            Case USE_LOCATION_3, USE_LOCATION_4
                 For chBand2 = 0 To UBound(ar_check_tv_band)
                     If (ar_check_tv_band(chBand2).tvUseFlg = True) Then
                         If (ar_check_tv_band(chBand2).guard_L = 0) Then
@@ -1261,13 +1261,13 @@ ERR_subCheckSrcFileAbleToWrite:
         getBandCode = &HFF
 
         Select Case locDat
-            Case 1
+            Case USE_LOCATION_1
                 getBandCode = Loc1_DBCode_Table(modelIdx, bandIdx)
-            Case 2
+            Case USE_LOCATION_2
                 getBandCode = Loc2_DBCode_Table(modelIdx, bandIdx)
-            Case 3
+            Case USE_LOCATION_3
                 getBandCode = Loc3_DBCode_Table(modelIdx, bandIdx)
-            Case 4
+            Case USE_LOCATION_4
                 getBandCode = Loc4_DBCode_Table(modelIdx, bandIdx)
         End Select
 
