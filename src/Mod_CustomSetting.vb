@@ -102,7 +102,7 @@ Module Mod_CustomSetting
                 End If
             Next
             ' Only location 1 with the JAB model gets the wider 183 header, as in the many-band form.
-            If loc = 1 And model = E_SIMUKE_INDEX.JAB Then
+            If loc = E_LOCATION.JAPAN And model = E_SIMUKE_INDEX.JAB Then
                 .DG_TV_CH.RowHeadersWidth = 183
             Else
                 .DG_TV_CH.RowHeadersWidth = 165
@@ -271,8 +271,8 @@ err_:
                 Set_Frequency_Val_and_Font(Form_CustomSetting.DG_TV_CH, row, D_INDEX_DOWN_VALUE, D_INDEX_DOWN, model, IniFileData.guardBandStep, rawL)
                 Set_Frequency_Val_and_Font(Form_CustomSetting.DG_TV_CH, row, D_INDEX_UP_VALUE, D_INDEX_UP, model, IniFileData.guardBandStep, rawU)
             Else
-                .Rows(row).Cells(3).Value = ""
-                .Rows(row).Cells(4).Value = ""
+                .Rows(row).Cells(D_INDEX_DOWN_VALUE).Value = ""
+                .Rows(row).Cells(D_INDEX_UP_VALUE).Value = ""
             End If
         End With
     End Sub

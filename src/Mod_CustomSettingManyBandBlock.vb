@@ -202,11 +202,11 @@ err_:
                             ' rows show blank cells.
                             If Bit16Value(j) And check_bit16 Then
                                 r = IniFileData.guardBandStep
-                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, 3, 0, simukeIndex(i), r, tv_cg_code)
-                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, 4, 1, simukeIndex(i), r, tv_band_num)
+                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_DOWN_VALUE, D_INDEX_DOWN, simukeIndex(i), r, tv_cg_code)
+                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_UP_VALUE, D_INDEX_UP, simukeIndex(i), r, tv_band_num)
                             Else
-                                .DG_TV_CHs(i).Rows(j).Cells(3).Value = ""
-                                .DG_TV_CHs(i).Rows(j).Cells(4).Value = ""
+                                .DG_TV_CHs(i).Rows(j).Cells(D_INDEX_DOWN_VALUE).Value = ""
+                                .DG_TV_CHs(i).Rows(j).Cells(D_INDEX_UP_VALUE).Value = ""
                             End If
 
                             .DG_TV_CHs(i).Rows(j).Cells(0).ReadOnly = True
@@ -215,7 +215,7 @@ err_:
                         Next
                         ' Only location 1 with the JAB band gets the wider 183 header.
                         Select Case IniFileData.location
-                            Case 1
+                            Case E_LOCATION.JAPAN
                                 If simukeIndex(i) = E_SIMUKE_INDEX.JAB Then
                                     .DG_TV_CHs(i).RowHeadersWidth = 183
                                 Else
@@ -231,7 +231,7 @@ err_:
                         '-----------------------------------
                         .Cmb_GP_Indexs(i).Items.Clear()
                         ' Twelve GP entries, C01 to C12, matching the 12 CG entries handled below.
-                        For j = 0 To 11
+                        For j = 0 To NUM_CUSTOM_GP
                             .Cmb_GP_Indexs(i).Items.Add("C" + (j + 1).ToString("D2"))
                         Next
 
@@ -287,7 +287,7 @@ err_:
                         ' channel count.
                         Control_custom_channel_visible(sel_index, .DG_CGs(i))
 
-                        For j = 0 To 11
+                        For j = 0 To NUM_CUSTOM_GP
                             ' Bits for CG entries 0-7 sit in byte 13 and bits for entries 8-11 in
                             ' byte 12. For example, j = 10 gives byteNo 1 and bitNo 2, so byte 12,
                             ' bit 2. A band code is read from page topPage+5 only when that bit is
@@ -357,7 +357,7 @@ err_:
         ' Only location 1 saves. Any other location leaves through Exit Function, which returns
         ' False.
         Select Case IniFileData.location
-            Case 1
+            Case E_LOCATION.JAPAN
                 ' Tab index maps to the LD_Table column. WL_WM_WH uses columns 0-2 and WH_B_J1_2G
                 ' uses columns 2-4, so WH is column 2 in both. Any other model or tab returns
                 ' False.
