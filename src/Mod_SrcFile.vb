@@ -44,7 +44,7 @@ Module Mod_SrcFile
         Dim intFreqIndex As Integer
         ' Zero-based row of LDCode_Table. A location of 0 gives -1, the lookup raises an error,
         ' and the build returns False.
-        Dim intCmdStr As Integer = IniFileData.location - 1
+        Dim intLocIndex As Integer = IniFileData.location - 1
         Dim strCustomName As String
         Dim strCustomNameOne As String
         Dim strFreq As String
@@ -63,9 +63,9 @@ Module Mod_SrcFile
         ' returns False with pBytAry partly filled.
         On Error GoTo ERR_MakeSrcData
 
-        Dim intMaxCustomGPNum As Integer = obj_Cmb_CH_Num.SelectedItem
+        Dim intCustomChNum As Integer = obj_Cmb_CH_Num.SelectedItem
         Dim intNumOfTVBand As Integer = tMyInfo.tDest(CInt(modelIndex)).tTVChannel.Length
-        Dim intMaxCustomCHNum As Integer = CH_NUM_MAX_CUSTOM_GP
+        Dim intCustomGpNum As Integer = CH_NUM_MAX_CUSTOM_GP
 
         '塊でファイル内サイズが固定になる
         Dim HeaderSize As Integer = FILE_HEADER_SIZE
@@ -74,7 +74,7 @@ Module Mod_SrcFile
         ' slot, where the slot count is the combo box value. Example: 16 slots give 2 + 32 = 34
         ' bytes per record, so 12 records take 408 bytes. The group loop below writes groups 0 to
         ' NUM_CUSTOM_GP, which is CH_NUM_MAX_CUSTOM_GP - 1, so the footer lands at the array end.
-        Dim CGSize As Integer = intMaxCustomCHNum * (2 + 2 * intMaxCustomGPNum)
+        Dim CGSize As Integer = intCustomGpNum * (2 + 2 * intCustomChNum)
         Dim DLMSize As Integer = TVSize + CGSize
         Dim FooterSize As Integer = FILE_FOOTER_SIZE
 
@@ -121,7 +121,7 @@ Module Mod_SrcFile
                     ' CheckSrcFile requires this to be 1 to 4 and equal to IniFileData.location.
                     pBytAry(intIndex) = IniFileData.location
                 Case 33
-                    pBytAry(intIndex) = LDCode_Table(intCmdStr, modelIndex)
+                    pBytAry(intIndex) = LDCode_Table(intLocIndex, modelIndex)
                 Case 34
                     ' A custom type of 1 forces the custom flag to 1. CheckSrcFile rejects values
                     ' above 1.
@@ -135,7 +135,7 @@ Module Mod_SrcFile
                 Case 37
                     ' Slots per group; this is read back as maxCustomCHNum and must appear in
                     ' IniFileData.customCHList.
-                    pBytAry(intIndex) = CByte(intMaxCustomGPNum)
+                    pBytAry(intIndex) = CByte(intCustomChNum)
                 Case Else
                     pBytAry(intIndex) = &HFF
             End Select
@@ -215,7 +215,7 @@ Module Mod_SrcFile
             '使用フラグ用
             booRet = False
 
-            For chBand3 = 0 To intMaxCustomGPNum - 1
+            For chBand3 = 0 To intCustomChNum - 1
                 strFreq = obj_DG_CG.Item(chBand2, chBand3).Value
 
                 ' In VB string comparison Nothing equals the empty string, so an unset cell and an
@@ -292,7 +292,7 @@ ERR_MakeSrcData:
     ''' </summary>
     Private Function makeCustomFlag(ByVal bytAry() As Byte) As Byte
         Dim customType As Byte
-        Dim customGroupNum As Byte
+        Dim tvBandNum As Byte
         Dim customChNum As Byte
         Dim intIndex As Integer
 
@@ -303,7 +303,7 @@ ERR_MakeSrcData:
         customType = bytAry(34)
         ' Byte 35 is the TV band count. It sets the size of the TV area and so where the group
         ' area starts. Byte 37 is the slot count per group.
-        customGroupNum = bytAry(35)
+        tvBandNum = bytAry(35)
         customChNum = bytAry(37)
 
         If customType = 1 Then
@@ -313,7 +313,7 @@ ERR_MakeSrcData:
 
         Dim tvChIndex As Integer = FILE_HEADER_SIZE
         'TVバンド
-        For intIndex = 0 To customGroupNum - 1
+        For intIndex = 0 To tvBandNum - 1
 
             If (bytAry(tvChIndex + intIndex * FILE_TV_BAND_ITEM_SIZE) = 0) Then
                 makeCustomFlag = 1
@@ -329,7 +329,7 @@ ERR_MakeSrcData:
             End If
         Next intIndex
 
-        Dim cgChIndex As Integer = FILE_HEADER_SIZE + FILE_TV_BAND_ITEM_SIZE * customGroupNum
+        Dim cgChIndex As Integer = FILE_HEADER_SIZE + FILE_TV_BAND_ITEM_SIZE * tvBandNum
         For intIndex = 0 To NUM_CUSTOM_GP
             If bytAry(cgChIndex + intIndex * (customChNum * 2 + 2)) = 1 Then
                 makeCustomFlag = 1
@@ -338,9 +338,9 @@ ERR_MakeSrcData:
             For freqIndex As Integer = 0 To customChNum - 1
                 ' Record offset 2 supplies the low-order byte of usFreq and offset 3 the
                 ' high-order byte, matching the little-endian layout.
-                Dim highByte As Byte = bytAry(cgChIndex + intIndex * (customChNum * 2 + 2) + freqIndex * 2 + 2)
-                Dim lowByte As Byte = bytAry(cgChIndex + intIndex * (customChNum * 2 + 2) + (freqIndex * 2 + 1) + 2)
-                Dim usFreq As UInt16 = highByte + lowByte * &H100
+                Dim lowByte As Byte = bytAry(cgChIndex + intIndex * (customChNum * 2 + 2) + freqIndex * 2 + 2)
+                Dim highByte As Byte = bytAry(cgChIndex + intIndex * (customChNum * 2 + 2) + (freqIndex * 2 + 1) + 2)
+                Dim usFreq As UInt16 = lowByte + highByte * &H100
                 If usFreq <> &HFFFF Then
                     makeCustomFlag = 1
                     Exit Function
@@ -868,7 +868,7 @@ ERR_DeleteUpdateData:
     ''' </summary>
     Public Function IsSrcFileCustomized(ByVal modelIndex As Integer, ByVal bytAry() As Byte) As Boolean
         Dim customType As Byte
-        Dim customGroupNum As Byte
+        Dim tvBandNum As Byte
         Dim customChNum As Byte
         Dim chBand3 As Integer
         Dim chBand2 As Integer
@@ -880,10 +880,10 @@ ERR_DeleteUpdateData:
 
         locData = IniFileData.location
         customType = bytAry(34)
-        customGroupNum = bytAry(35)
+        tvBandNum = bytAry(35)
         customChNum = bytAry(37)
 
-        For chBand2 = 0 To customGroupNum - 1
+        For chBand2 = 0 To tvBandNum - 1
             If ((locData = USE_LOCATION_2) And (modelIndex = 1)) Then
                 If chBand2 <> 7 Then
                     If bytAry(256 + 3 * chBand2) = 0 Then
@@ -938,7 +938,7 @@ ERR_DeleteUpdateData:
         For chBand2 = 0 To NUM_CUSTOM_GP
             ' Address of group chBand2's use flag: 256 + 3 per TV band + record size × group.
             ' Example: 5 bands, 16 slots and group 2 give 256 + 15 + 68 = 339.
-            If bytAry(256 + 3 * CInt(customGroupNum) + (customChNum * 2 + 2) * chBand2) = 1 Then
+            If bytAry(256 + 3 * CInt(tvBandNum) + (customChNum * 2 + 2) * chBand2) = 1 Then
                 IsSrcFileCustomized = True
                 Exit Function
             End If
@@ -966,14 +966,14 @@ ERR_isSrcFileCustomized:
         cgUseFlg = False
 
         Dim customType As Byte = bytAry(34)
-        Dim customGroupNum As Byte = bytAry(35)
+        Dim tvBandNum As Byte = bytAry(35)
         Dim customChNum As Byte = bytAry(37)
 
         Dim chBand2 As Integer
 
         ' tvUseFlg ends True only if the loop ran and found no band with flag 1, so a file with
         ' zero TV bands passes this step.
-        For chBand2 = 0 To customGroupNum - 1
+        For chBand2 = 0 To tvBandNum - 1
             If bytAry(256 + 3 * chBand2) = 1 Then
                 tvUseFlg = False
                 Exit For
@@ -994,7 +994,7 @@ ERR_isSrcFileCustomized:
         End If
 
         For chBand2 = 0 To NUM_CUSTOM_GP
-            If bytAry(256 + 3 * customGroupNum + (customChNum * 2 + 2) * chBand2) = 1 Then
+            If bytAry(256 + 3 * tvBandNum + (customChNum * 2 + 2) * chBand2) = 1 Then
                 cgUseFlg = False
                 Exit For
             Else
@@ -1029,7 +1029,7 @@ ERR_CheckSrcFileAbleToWrite:
         Dim reObj As Boolean
         Dim intNum As Integer = destIndex
         Dim customChNum As Byte
-        Dim customGroupNum As Byte
+        Dim tvBandNum As Byte
         Dim chBand2 As Integer
         Dim chBand4 As Integer
         Dim ar_check_cg() As T_CHECK_CG
@@ -1039,11 +1039,11 @@ ERR_CheckSrcFileAbleToWrite:
 
         locData = IniFileData.location
 
-        customGroupNum = bytAry(35)
+        tvBandNum = bytAry(35)
         customChNum = bytAry(37)
 
         ' Zero TV bands give an empty array, so no band is checked.
-        ReDim ar_check_tv_band(customGroupNum - 1)
+        ReDim ar_check_tv_band(tvBandNum - 1)
         ReDim ar_check_cg(CH_NUM_MAX_CUSTOM_GP - 1)
 
         For chBand2 = 0 To UBound(ar_check_cg)
@@ -1075,7 +1075,7 @@ ERR_CheckSrcFileAbleToWrite:
         For chBand2 = 0 To UBound(ar_check_cg)
             ' Any non-zero use flag marks a group as used here. Groups are read up to
             ' CH_NUM_MAX_CUSTOM_GP regardless of byte 36, and slots of unused groups stay 0.
-            If bytAry(256 + 3 * customGroupNum + (customChNum * 2 + 2) * chBand2) = 0 Then
+            If bytAry(256 + 3 * tvBandNum + (customChNum * 2 + 2) * chBand2) = 0 Then
                 ar_check_cg(chBand2).useFlg = False
             Else
                 ar_check_cg(chBand2).useFlg = True
@@ -1083,7 +1083,7 @@ ERR_CheckSrcFileAbleToWrite:
 
             If (ar_check_cg(chBand2).useFlg = True) Then
                 For chBand4 = 0 To UBound(ar_check_cg(chBand2).usFreq)
-                    ar_check_cg(chBand2).usFreq(chBand4) = bytAry(256 + 3 * customGroupNum + (customChNum * 2 + 2) * chBand2 + 2 + 2 * chBand4) + bytAry(256 + 3 * customGroupNum + (customChNum * 2 + 2) * chBand2 + 2 + 2 * chBand4 + 1) * &H100
+                    ar_check_cg(chBand2).usFreq(chBand4) = bytAry(256 + 3 * tvBandNum + (customChNum * 2 + 2) * chBand2 + 2 + 2 * chBand4) + bytAry(256 + 3 * tvBandNum + (customChNum * 2 + 2) * chBand2 + 2 + 2 * chBand4 + 1) * &H100
                 Next
             End If
         Next chBand2
@@ -1214,7 +1214,7 @@ ERR_subCheckSrcFileAbleToWrite:
     ''' <remarks></remarks>
     Public Function IsOKMaxCustomGroups(ByVal modelIndex As Integer, ByVal bytAry() As Byte, ByRef ptRet As T_RESULT_CUSTOM_INFO) As Boolean
         Dim rtn As Boolean = True
-        Dim strFreq As Byte
+        Dim bandCode As Byte
         Dim bandIndex As Integer
         Dim maxNum As Integer = bytAry(37)
         Dim maxCG As Integer = bytAry(36)
@@ -1230,8 +1230,8 @@ ERR_subCheckSrcFileAbleToWrite:
             ' Only groups with use flag exactly 1 are counted, and groups beyond byte 36 are not
             ' read.
             If bytAry(256 + 3 * intTVBandNum + indexA * (2 + 2 * maxNum)) = 1 Then
-                strFreq = bytAry(256 + 3 * intTVBandNum + indexA * (2 + 2 * maxNum) + 1)
-                bandIndex = Mod_CustomSetting.GetBandIndexFromBandCode(strFreq, CByte(modelIndex))
+                bandCode = bytAry(256 + 3 * intTVBandNum + indexA * (2 + 2 * maxNum) + 1)
+                bandIndex = Mod_CustomSetting.GetBandIndexFromBandCode(bandCode, CByte(modelIndex))
                 '使用フラグONの場合にしか数を取得しない
                 ar_useCgofBand(bandIndex) = ar_useCgofBand(bandIndex) + 1
             End If
