@@ -64,7 +64,7 @@ Module Mod_SrcFile
         On Error GoTo ERR_MakeSrcData
 
         Dim intCustomChNum As Integer = obj_Cmb_CH_Num.SelectedItem
-        Dim intNumOfTVBand As Integer = tMyInfo.tDest(CInt(modelIndex)).tTVChannel.Length
+        Dim intNumOfTVBand As Integer = tMyInfo.tDest(modelIndex).tTVChannel.Length
         Dim intCustomGpNum As Integer = CH_NUM_MAX_CUSTOM_GP
 
         '塊でファイル内サイズが固定になる
@@ -491,7 +491,6 @@ ERR_ReadSrcFile:
         Dim ckAdr As Integer
         Dim uiCalcSum As UInt32
         Dim uiFileSum As UInt32
-        Dim bData As Byte
         Dim loc As Integer = IniFileData.location - 1
         Dim fileExist As Boolean
 
@@ -558,12 +557,7 @@ ERR_ReadSrcFile:
         End If
 
         '最後にチェックサムが間違ってないかのチェック
-        ckDat = bAray(35)
-        bData = bAray(36)
-        ' uiFileSum briefly holds byte 37 only to pass it on; it is reloaded with the stored
-        ' checksum below.
-        uiFileSum = bAray(37)
-        ckAdr = getCheckSumAddress(ckDat, bData, uiFileSum)
+        ckAdr = getCheckSumAddress(bAray(35), bAray(36), bAray(37))
         ' The sum covers every byte except the last four of the file, while the stored sum is read
         ' at the address derived from the header. They agree only when the file length equals that
         ' address plus 4. A longer file also sums extra bytes, including the stored checksum, and
@@ -601,7 +595,6 @@ ERR_CheckSrcFile:
         Dim mCS_GPCH_CH_index As Integer
         Dim i As Integer
         Dim customName As String = ""
-        Dim usFreq As UInt16
         Dim intNum As Integer = destIndex
 
 
@@ -652,8 +645,7 @@ ERR_CheckSrcFile:
             'CHループ
             For CS_GPCH_CH_index = 0 To (tMyInfo.tDest(intNum).tUpdate.maxCustomCHNum - 1)
                 ' The byte after the slot start is the high byte.
-                usFreq = CType(bAray(mCS_GPCH_index + CS_GPCH_Group_index * (tMyInfo.tDest(intNum).tUpdate.maxCustomCHNum * 2 + FILE_CG_CH_ITEM_SIZE) + CS_GPCH_CH_index * FILE_CG_CH_ITEM_SIZE + FILE_CG_CH_ITEM_SIZE + 1) * &H100 + bAray(mCS_GPCH_index + CS_GPCH_Group_index * (tMyInfo.tDest(intNum).tUpdate.maxCustomCHNum * 2 + FILE_CG_CH_ITEM_SIZE) + CS_GPCH_CH_index * FILE_CG_CH_ITEM_SIZE + FILE_CG_CH_ITEM_SIZE), UInt16)
-                tMyInfo.tDest(intNum).tUpdate.tCS_GPCH(CS_GPCH_Group_index).usFreq(CS_GPCH_CH_index) = usFreq
+                tMyInfo.tDest(intNum).tUpdate.tCS_GPCH(CS_GPCH_Group_index).usFreq(CS_GPCH_CH_index) = CType(bAray(mCS_GPCH_index + CS_GPCH_Group_index * (tMyInfo.tDest(intNum).tUpdate.maxCustomCHNum * 2 + FILE_CG_CH_ITEM_SIZE) + CS_GPCH_CH_index * FILE_CG_CH_ITEM_SIZE + FILE_CG_CH_ITEM_SIZE + 1) * &H100 + bAray(mCS_GPCH_index + CS_GPCH_Group_index * (tMyInfo.tDest(intNum).tUpdate.maxCustomCHNum * 2 + FILE_CG_CH_ITEM_SIZE) + CS_GPCH_CH_index * FILE_CG_CH_ITEM_SIZE + FILE_CG_CH_ITEM_SIZE), UInt16)
             Next
         Next
 
@@ -958,7 +950,6 @@ ERR_isSrcFileCustomized:
     Public Function CheckSrcFileAbleToWrite(ByVal bytAry() As Byte, ByVal destIndex As Byte) As Boolean
         Dim tvUseFlg As Boolean
         Dim cgUseFlg As Boolean
-        Dim rtnFlg As Boolean = True
 
         On Error GoTo ERR_CheckSrcFileAbleToWrite
 
@@ -983,14 +974,12 @@ ERR_isSrcFileCustomized:
         Next chBand2
 
         If tvUseFlg = True Then
-            rtnFlg = False
-            Return rtnFlg
+            Return False
         End If
 
         'CUSTOM_TYPE_ALL_で0ならば、書き込み可能である
         If customType = 0 Then
-            rtnFlg = True
-            Return rtnFlg
+            Return True
         End If
 
         For chBand2 = 0 To NUM_CUSTOM_GP
@@ -1003,13 +992,10 @@ ERR_isSrcFileCustomized:
         Next chBand2
 
         If cgUseFlg = True Then
-            rtnFlg = False
-            Return rtnFlg
+            Return False
         End If
 
-        rtnFlg = subCheckSrcFileAbleToWrite(bytAry, destIndex)
-
-        Return rtnFlg
+        Return subCheckSrcFileAbleToWrite(bytAry, destIndex)
 
 ERR_CheckSrcFileAbleToWrite:
 
@@ -1066,8 +1052,8 @@ ERR_CheckSrcFileAbleToWrite:
                 ' Band limits are start × 40 plus the lower guard, and end × 40 minus the upper
                 ' guard. Example: start 470 with guard 5 gives 18805. A result outside 0 to 65535
                 ' raises an error, and the check returns False.
-                ar_check_tv_band(chBand2).usMinFreq = CType(tMyInfo.tDest(CInt(intNum)).tTVChannel(chBand2).startFreq * 40 + ar_check_tv_band(chBand2).guard_L, UInt16)
-                ar_check_tv_band(chBand2).usMaxFreq = CType(tMyInfo.tDest(CInt(intNum)).tTVChannel(chBand2).endFreq * 40 - ar_check_tv_band(chBand2).guard_U, UInt16)
+                ar_check_tv_band(chBand2).usMinFreq = CType(tMyInfo.tDest(intNum).tTVChannel(chBand2).startFreq * 40 + ar_check_tv_band(chBand2).guard_L, UInt16)
+                ar_check_tv_band(chBand2).usMaxFreq = CType(tMyInfo.tDest(intNum).tTVChannel(chBand2).endFreq * 40 - ar_check_tv_band(chBand2).guard_U, UInt16)
             End If
         Next chBand2
 
@@ -1095,10 +1081,10 @@ ERR_CheckSrcFileAbleToWrite:
                         For chBand2 = 0 To UBound(ar_check_tv_band)
                             If (ar_check_tv_band(chBand2).tvUseFlg = True) Then
                                 If (ar_check_tv_band(chBand2).guard_L = 0) Then
-                                    reObj = Check_Greater_LessOrEqual(CInt(chBand2), 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
+                                    reObj = Check_Greater_LessOrEqual(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
                                     If reObj = True Then Exit For
                                 Else
-                                    reObj = Check_GreaterOrEqual_LessOrEqual(CInt(chBand2), 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
+                                    reObj = Check_GreaterOrEqual_LessOrEqual(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
                                     If reObj = True Then Exit For
                                 End If
                             End If
@@ -1108,10 +1094,10 @@ ERR_CheckSrcFileAbleToWrite:
                         For chBand2 = 0 To UBound(ar_check_tv_band)
                             If (ar_check_tv_band(chBand2).tvUseFlg = True) Then
                                 If (ar_check_tv_band(chBand2).guard_U = 0) Then
-                                    reObj = Check_GreaterOrEqual_Less(CInt(chBand2), 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
+                                    reObj = Check_GreaterOrEqual_Less(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
                                     If reObj = True Then Exit For
                                 Else
-                                    reObj = Check_GreaterOrEqual_LessOrEqual(CInt(chBand2), 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
+                                    reObj = Check_GreaterOrEqual_LessOrEqual(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
                                     If reObj = True Then Exit For
                                 End If
                             End If
@@ -1132,10 +1118,10 @@ ERR_CheckSrcFileAbleToWrite:
                 For chBand2 = 0 To UBound(ar_check_tv_band)
                     If (ar_check_tv_band(chBand2).tvUseFlg = True) Then
                         If (ar_check_tv_band(chBand2).guard_L = 0) Then
-                            reObj = Check_Greater_LessOrEqual(CInt(chBand2), 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
+                            reObj = Check_Greater_LessOrEqual(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
                             If reObj = True Then Exit For
                         Else
-                            reObj = Check_GreaterOrEqual_LessOrEqual(CInt(chBand2), 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
+                            reObj = Check_GreaterOrEqual_LessOrEqual(chBand2, 0, UBound(ar_check_cg), ar_check_tv_band, ar_check_cg)
                             If reObj = True Then Exit For
                         End If
                     End If
