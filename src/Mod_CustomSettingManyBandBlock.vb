@@ -31,19 +31,19 @@ err_:
         Dim k As Integer
         Dim tv_gb As Integer
         Dim gp_gb As Integer
-        Dim tv_band_num As Integer
+        Dim rawGuardU As Integer
         Dim r As Integer
         Dim localIdx As Integer = IniFileData.location - 1
         Dim simukeIndex() As E_SIMUKE_INDEX
         Dim topPage As Integer
         Dim parentIndex As Integer
         Dim childIndex As Integer
-        Dim lowerChByte As Byte
+        Dim destCode As Byte
         Dim channleName As String = ""
         Dim tvChNum As Integer
         Dim check_bit16 As UInt16
-        Dim lowerCh As UInt16
-        Dim tv_cg_code As Integer
+        Dim blockAdr As UInt16
+        Dim rawGuardL As Integer
         Dim byteNo As Integer
         Dim bitNo As Integer
         Dim bandIndex As Integer
@@ -64,7 +64,7 @@ err_:
                     parentIndex = tMyInfo.tModelProperty.parentIndex
                     childIndex = tMyInfo.tModelProperty.childIndex
                     .Text = "Property " + Form_Top.TreeView1.Nodes(parentIndex).Nodes(childIndex).Text
-                    lowerChByte = EepromData_Read(1).data(0)
+                    destCode = EepromData_Read(1).data(0)
 
                     ' The Select below writes three entries into simukeIndex and labels exactly
                     ' three tabs. A block count below 3 therefore raises an error and ends at
@@ -76,7 +76,7 @@ err_:
                     ReDim simukeIndex(block_count - 1)
                     ' Byte 0 of page 1 picks the band trio. Any value other than 115 or 116 resets
                     ' the event and leaves the tabs unfilled.
-                    Select Case lowerChByte
+                    Select Case destCode
                         Case 115
                             simukeIndex(0) = E_SIMUKE_INDEX.WL
                             simukeIndex(1) = E_SIMUKE_INDEX.WM
@@ -108,11 +108,11 @@ err_:
                         '   CustomChannel Names
                         '-----------------------------------
 
-                        lowerCh = EepromData_Read(0).data(1 + i * 2) + EepromData_Read(0).data(2 + i * 2) * &H100
+                        blockAdr = EepromData_Read(0).data(1 + i * 2) + EepromData_Read(0).data(2 + i * 2) * &H100
 
                         ' Relative to topPage, page +3 holds name, type, TV count and flags, page
                         ' +4 holds guard bands, and page +5 holds band codes.
-                        topPage = GetEepRomTopPage(lowerCh, EepromData_Read)
+                        topPage = GetEepRomTopPage(blockAdr, EepromData_Read)
                         .Txt_Custom_Names(i).ReadOnly = True
                         channleName = ""
 
@@ -180,10 +180,10 @@ err_:
                                 tv_gb = EepromData_Read(topPage + 4).data(0 + j)
                                 tv_gb = tv_gb \ (IniFileData.guardBandStep \ IniFileData.basicGuardBand)
                                 .DG_TV_CHs(i).Rows(j).Cells(1).Value = tv_gb
-                                tv_cg_code = EepromData_Read(topPage + 4).data(0 + j)
+                                rawGuardL = EepromData_Read(topPage + 4).data(0 + j)
                             Else
                                 .DG_TV_CHs(i).Rows(j).Cells(1).Value = 0
-                                tv_cg_code = 0
+                                rawGuardL = 0
                             End If
 
                             ' GP guard bands occupy bytes 16 onward of page topPage+4, directly
@@ -192,18 +192,18 @@ err_:
                                 gp_gb = EepromData_Read(topPage + 4).data(16 + j)
                                 gp_gb = gp_gb \ (IniFileData.guardBandStep \ IniFileData.basicGuardBand)
                                 .DG_TV_CHs(i).Rows(j).Cells(2).Value = gp_gb
-                                tv_band_num = EepromData_Read(topPage + 4).data(16 + j)
+                                rawGuardU = EepromData_Read(topPage + 4).data(16 + j)
                             Else
                                 .DG_TV_CHs(i).Rows(j).Cells(2).Value = 0
-                                tv_band_num = 0
+                                rawGuardU = 0
                             End If
 
                             ' Frequency columns are filled only for enabled channels; disabled
                             ' rows show blank cells.
                             If Bit16Value(j) And check_bit16 Then
                                 r = IniFileData.guardBandStep
-                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_DOWN_VALUE, D_INDEX_DOWN, simukeIndex(i), r, tv_cg_code)
-                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_UP_VALUE, D_INDEX_UP, simukeIndex(i), r, tv_band_num)
+                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_DOWN_VALUE, D_INDEX_DOWN, simukeIndex(i), r, rawGuardL)
+                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_UP_VALUE, D_INDEX_UP, simukeIndex(i), r, rawGuardU)
                             Else
                                 .DG_TV_CHs(i).Rows(j).Cells(D_INDEX_DOWN_VALUE).Value = ""
                                 .DG_TV_CHs(i).Rows(j).Cells(D_INDEX_UP_VALUE).Value = ""
@@ -345,14 +345,14 @@ err_:
 
         Dim srcData() As Byte = Nothing
         Dim simuke_index As E_SIMUKE_INDEX
-        Dim block_count As Integer
+        Dim loc_idx As Integer
         Dim local_idx As Integer
         Dim file_path As String
 
         simuke_index = tMyInfo.tModelProperty.simukeIndex
-        ' block_count here holds location - 1, the same LD_Table row index as localIdx in the
+        ' loc_idx here holds location - 1, the same LD_Table row index as localIdx in the
         ' loader.
-        block_count = IniFileData.location - 1
+        loc_idx = IniFileData.location - 1
 
         ' Only location 1 saves. Any other location leaves through Exit Function, which returns
         ' False.
@@ -393,7 +393,7 @@ err_:
                     ' A file name is suggested only in display state 3; otherwise the dialog keeps
                     ' its previous name.
                     If CustomGPManyBandBlock_DispState = 3 Then
-                        .SaveFileDialog1.FileName = LD_Table(block_count, local_idx) + "_" + Trim(.Txt_Custom_Names(selIndex).Text)
+                        .SaveFileDialog1.FileName = LD_Table(loc_idx, local_idx) + "_" + Trim(.Txt_Custom_Names(selIndex).Text)
 
                     End If
 
