@@ -32,12 +32,9 @@ err_:
         Dim tv_gb As Integer
         Dim gp_gb As Integer
         Dim rawGuardU As Integer
-        Dim r As Integer
         Dim localIdx As Integer = IniFileData.location - 1
         Dim simukeIndex() As E_SIMUKE_INDEX
         Dim topPage As Integer
-        Dim parentIndex As Integer
-        Dim childIndex As Integer
         Dim destCode As Byte
         Dim channleName As String = ""
         Dim tvChNum As Integer
@@ -61,9 +58,7 @@ err_:
                 End With
 
                 With Form_CustomSettingManyBandBlock
-                    parentIndex = tMyInfo.tModelProperty.parentIndex
-                    childIndex = tMyInfo.tModelProperty.childIndex
-                    .Text = "Property " + Form_Top.TreeView1.Nodes(parentIndex).Nodes(childIndex).Text
+                    .Text = "Property " + Form_Top.TreeView1.Nodes(tMyInfo.tModelProperty.parentIndex).Nodes(tMyInfo.tModelProperty.childIndex).Text
                     destCode = EepromData_Read(1).data(0)
 
                     ' The Select below writes three entries into simukeIndex and labels exactly
@@ -201,9 +196,8 @@ err_:
                             ' Frequency columns are filled only for enabled channels; disabled
                             ' rows show blank cells.
                             If Bit16Value(j) And check_bit16 Then
-                                r = IniFileData.guardBandStep
-                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_DOWN_VALUE, D_INDEX_DOWN, simukeIndex(i), r, rawGuardL)
-                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_UP_VALUE, D_INDEX_UP, simukeIndex(i), r, rawGuardU)
+                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_DOWN_VALUE, D_INDEX_DOWN, simukeIndex(i), IniFileData.guardBandStep, rawGuardL)
+                                Set_Frequency_Val_and_Font(.DG_TV_CHs(i), j, D_INDEX_UP_VALUE, D_INDEX_UP, simukeIndex(i), IniFileData.guardBandStep, rawGuardU)
                             Else
                                 .DG_TV_CHs(i).Rows(j).Cells(D_INDEX_DOWN_VALUE).Value = ""
                                 .DG_TV_CHs(i).Rows(j).Cells(D_INDEX_UP_VALUE).Value = ""
@@ -282,10 +276,9 @@ err_:
                         For j = 0 To &H17
                             .DG_CGs(i).Rows(j).HeaderCell.Value = "#" + (j + 1).ToString("D2")
                         Next
-                        Dim sel_index As Integer = .Cmb_CH_Nums(i).SelectedIndex
                         ' Visibility is applied after the rows exist and depends on the selected
                         ' channel count.
-                        Control_custom_channel_visible(sel_index, .DG_CGs(i))
+                        Control_custom_channel_visible(.Cmb_CH_Nums(i).SelectedIndex, .DG_CGs(i))
 
                         For j = 0 To NUM_CUSTOM_GP
                             ' Bits for CG entries 0-7 sit in byte 13 and bits for entries 8-11 in
@@ -347,7 +340,6 @@ err_:
         Dim simuke_index As E_SIMUKE_INDEX
         Dim loc_idx As Integer
         Dim local_idx As Integer
-        Dim file_path As String
 
         simuke_index = tMyInfo.tModelProperty.simukeIndex
         ' loc_idx here holds location - 1, the same LD_Table row index as localIdx in the
@@ -410,8 +402,7 @@ err_:
                     ' message is shown and nothing is written.
                     If IsSrcFileCustomized(local_idx, srcData) = True Then
                         If .SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.OK Then
-                            file_path = .SaveFileDialog1.FileName
-                            WriteSrcFile(srcData, file_path)
+                            WriteSrcFile(srcData, .SaveFileDialog1.FileName)
                         End If
                     Else
                         SubMsg(E_MSG_INDEX.ERR_NOT_SAVE_FILE2, "", "Save as")
