@@ -271,7 +271,7 @@ ErrMsg:
                     ' Val always reads "." as the decimal point, whatever the regional setting. It
                     ' stops at the first character it cannot parse and gives 0 for text with no
                     ' leading number.
-                    dblFreq = Val(Trim(strFreq))
+                    dblFreq = Val(strFreq)
                     ' The frequency is stored as a count of 25 kHz steps: MHz times 1000 gives
                     ' kHz, and \ keeps the whole quotient. For example, "806.125" gives 806125 and
                     ' then 32245.
@@ -362,10 +362,8 @@ ErrMsg:
         '*******************************************************************
         '[Set Custom Group cX]
         '*******************************************************************
-        With Form_SettingCustomGroup
-            ' The title is built from the zero-based index, so index 4 gives "Custom Group C05".
-            Form_SettingCustomGroup.Text = "Custom Group C" & (CG_selectedIndex + 1).ToString("D2")
-        End With
+        ' The title is built from the zero-based index, so index 4 gives "Custom Group C05".
+        Form_SettingCustomGroup.Text = "Custom Group C" & (CG_selectedIndex + 1).ToString("D2")
 
         '*******************************************************************
         '[Set Band]
