@@ -404,6 +404,7 @@ CatchFunction:
         Dim maxCH As Integer                                '全てのデスティネーションを見た時の最大チャンネル数
         Dim tmpLinCode As Integer                           '既に発売済みのLocationのローカルコードに置き換えた変数
         Dim tmpCount As Integer                             'チャンネル数用変数
+        Dim tmpName As String                               '名前用変数
         Dim tmpIndex As Integer                             'インデックス用変数
         Dim tmpStartFreq As Integer                         '開始周波数用スクラッチパッド
         Dim tmpEndFreq As Integer                           '終了周波数用スクラッチパッド
@@ -496,6 +497,7 @@ CatchFunction:
                     '同じローカルコードがあった
                     If CInt(tmpSplit(1)) = LDCode_Table(tmpIndex, j) Then
                         'テレビチャンネル名
+                        tmpName = tmpSplit(5)
                         'ローカルコードに対する情報格納
                         tmpLinCode = CInt(tmpSplit(2))
                         tmpCount = CInt(tmpSplit(3))
@@ -503,7 +505,7 @@ CatchFunction:
                         tmpEndFreq = CInt(tmpSplit(7))
 
                         '名前
-                        tMyInfo.tDest(j).tTVChannel(tmpCount).name = tmpSplit(5)
+                        tMyInfo.tDest(j).tTVChannel(tmpCount).name = tmpName
                         '表示フラグ
                         If CInt(tmpSplit(4)) <> 0 Then        '0以外を全て表示
                             tMyInfo.tDest(j).tTVChannel(tmpCount).dispFlag = True
@@ -784,7 +786,7 @@ CatchSub:
     Private Sub make_Band_All_Freq()
 
         Dim Ch As Integer                                      'チャンネル数合計
-        Dim startGp As Integer                                 'バンドサイズ
+        Dim startGp As Integer                                 '先頭グループ番号
         Dim mGp As Integer                                     'メモリーグループサイズ
         Dim i, j, k As Integer
 
